@@ -1,0 +1,82 @@
+-- Common database (appSetting DB_COMMON). Plain T-SQL that SQL Server and SQLite both accept;
+-- batches are split at GO lines, each CREATE VIEW in its own batch.
+-- SENCOM: code master (c_hd '50'). c_id '38' eras (c_key '1'..'5', c_sdata first day, c_ssdata letter),
+-- c_id '14' c_key '12' direct-search flag (c_sb1 '1' = on). The vSENCOM_* views pick one c_id each:
+-- 01 性別, 02 続柄, 03 選挙人属性, 04 町丁目, 05 投票区, 06 異動事由 (c_sb1 = priority), 90 詳細設定 (c_sb1 = value).
+-- vSENCOM_町丁目 / 投票区 expose c_hd, always '50', so the code's "WHERE [c_hd] IS NULL" yields no rows.
+CREATE TABLE SENCOM (
+    c_hd varchar(2) NOT NULL,
+    c_id varchar(2) NOT NULL,
+    c_key varchar(10) NOT NULL,
+    c_data nvarchar(100) NULL,
+    c_sb1 nvarchar(260) NULL,
+    c_sdata nvarchar(60) NULL,
+    c_ssdata nvarchar(60) NULL,
+    PRIMARY KEY (c_hd, c_id, c_key)
+);
+
+-- Elections: one register database <DB_ELECTOR><j_renban> per row; j_del '1' = deleted.
+CREATE TABLE E_SENJYO (
+    j_renban int NOT NULL PRIMARY KEY,
+    j_tday char(8) NOT NULL,
+    j_del char(1) NULL
+);
+
+-- Inspection applications: s_houcd 1 inspection, 2 personal, 3 sampling.
+CREATE TABLE E_SENSIN (
+    s_sday varchar(8) NOT NULL,
+    s_renban int NOT NULL,
+    s_houcd int NOT NULL,
+    PRIMARY KEY (s_sday, s_renban)
+);
+
+-- Areas of an application: h_hannikbn 1 ward (投票区), 2 town (町丁目); h_hannicd numeric text.
+CREATE TABLE E_SENHAN (
+    h_sday varchar(8) NOT NULL,
+    h_renban int NOT NULL,
+    h_hannikbn varchar(1) NOT NULL,
+    h_hannicd varchar(6) NOT NULL,
+    PRIMARY KEY (h_sday, h_renban, h_hannikbn, h_hannicd)
+);
+
+-- Session log: inserted at sign-in (l_erenban = inspection count), l_etim written at the end.
+-- No primary key: two sign-ins at the same moment could compute the same l_erenban.
+CREATE TABLE E_SENLOG (
+    l_sday varchar(8) NOT NULL,
+    l_renban int NOT NULL,
+    l_erenban int NOT NULL,
+    l_userid varchar(10) NULL,
+    l_sdate char(8) NULL,
+    l_stim char(4) NULL,
+    l_etim char(4) NULL
+);
+
+-- List layout: one row per cell (l_row, l_col); l_itemna is the data column bound there.
+CREATE TABLE E_SENLAY (
+    l_itemcd varchar(4) NOT NULL,
+    l_itemna nvarchar(20) NOT NULL,
+    l_itemdna nvarchar(20) NULL,
+    l_col int NOT NULL,
+    l_row int NOT NULL,
+    l_haba int NOT NULL,
+    l_takasa int NULL,
+    l_fsize int NOT NULL,
+    l_bold char(1) NOT NULL,
+    l_font nvarchar(40) NULL,
+    l_align char(1) NOT NULL,
+    PRIMARY KEY (l_row, l_col)
+);
+GO
+CREATE VIEW vSENCOM_詳細設定 AS SELECT c_key, c_sb1 FROM SENCOM WHERE c_hd = '50' AND c_id = '90';
+GO
+CREATE VIEW vSENCOM_異動事由 AS SELECT c_key, c_data, c_sb1 FROM SENCOM WHERE c_hd = '50' AND c_id = '06';
+GO
+CREATE VIEW vSENCOM_性別 AS SELECT c_key, c_data FROM SENCOM WHERE c_hd = '50' AND c_id = '01';
+GO
+CREATE VIEW vSENCOM_続柄 AS SELECT c_key, c_data FROM SENCOM WHERE c_hd = '50' AND c_id = '02';
+GO
+CREATE VIEW vSENCOM_選挙人属性 AS SELECT c_key, c_data FROM SENCOM WHERE c_hd = '50' AND c_id = '03';
+GO
+CREATE VIEW vSENCOM_町丁目 AS SELECT c_hd, c_key, c_data FROM SENCOM WHERE c_hd = '50' AND c_id = '04';
+GO
+CREATE VIEW vSENCOM_投票区 AS SELECT c_hd, c_key, c_data FROM SENCOM WHERE c_hd = '50' AND c_id = '05';
