@@ -66,7 +66,8 @@ http {
     server {
         listen 127.0.0.1:$WEB_PORT;
         root $SITE_DIR;
-        index login.aspx;
+        absolute_redirect off;
+        location = / { return 302 /login.aspx; }
         location ~ \.(css|js)\$ { }
         location / {
             include /etc/nginx/fastcgi_params;

@@ -1,5 +1,5 @@
 ' Test helper: a browser over HTTP that keeps the session cookie and posts a page's form back with
-' its hidden fields (__VIEWSTATE, __EVENTVALIDATION, the hid* fields) and the clicked button.
+' its hidden fields (__VIEWSTATE, __EVENTVALIDATION, the hid* fields) and the clicked button (Nothing: a postback without a button).
 Imports System.Net
 Imports System.Net.Http
 Imports System.Text.RegularExpressions
@@ -28,7 +28,7 @@ Public Class Browser
                 If pair.Value Is Nothing Then form.Remove(pair.Key) Else form(pair.Key) = pair.Value
             Next
         End If
-        form(button) = Attribute(Regex.Match(Html, "<input[^>]*name=""" & button & """[^>]*>").Value, "value")
+        If button IsNot Nothing Then form(button) = Attribute(Regex.Match(Html, "<input[^>]*name=""" & button & """[^>]*>").Value, "value")
         Dim action As String = HttpUtility.HtmlDecode(Attribute(Regex.Match(Html, "<form[^>]*>").Value, "action"))
         Return Receive(mClient.PostAsync(New Uri(Url, action), New FormUrlEncodedContent(form)).Result)
     End Function

@@ -19,7 +19,7 @@ Public Class Site
     End Sub
 
     ''' <summary>With unreachableDatabase, web.config points at a closed port instead of the stand-in.</summary>
-    Public Sub New(unreachableDatabase As Boolean)
+    Protected Sub New(unreachableDatabase As Boolean)
         Dim root As String = AppDomain.CurrentDomain.BaseDirectory
         Do Until File.Exists(Path.Combine(root, "start.sh"))
             root = Path.GetDirectoryName(root.TrimEnd("/"c))
@@ -86,4 +86,13 @@ End Class
 <CollectionDefinition("Site")>
 Public Class SiteCollection
     Implements ICollectionFixture(Of Site)
+End Class
+
+''' <summary>The program with web.config pointing at a closed port: every database call fails.</summary>
+Public Class UnreachableSite
+    Inherits Site
+
+    Public Sub New()
+        MyBase.New(True)
+    End Sub
 End Class
