@@ -1,4 +1,4 @@
-' Stand-in for Microsoft SQL Server (stubs/SqlServer): one client connection - PRELOGIN, LOGIN7, SQL batches, RPC, transactions
+' Stand-in for Microsoft SQL Server (stubs/SqlServer): one client connection - PRELOGIN, LOGIN7, SQL batches, RPC
 Imports System.IO
 Imports System.Net.Sockets
 Imports System.Text
@@ -12,7 +12,6 @@ Class Session
     Private loginDb As String
     Private currentDb As String
     Private db As SqliteConnection
-    Private inTransaction As Boolean
 
     Sub New(client As TcpClient, spid As Integer)
         Me.client = client
@@ -28,7 +27,7 @@ Class Session
                 Dim type = ReadMessage(payload, status)
                 If type < 0 Then Exit Do
                 Dim b As New TdsBuffer()
-                If (status And &H18) <> 0 Then ResetConnection(b, (status And &H8) <> 0)
+                If (status And &H18) <> 0 Then ResetConnection(b)
                 Select Case type
                     Case &H12 : PreLogin(b)
                     Case &H10
@@ -40,7 +39,6 @@ Class Session
                         Dim start = SkipHeaders(payload)
                         Execute(Encoding.Unicode.GetString(payload, start, payload.Length - start), Nothing, b, False)
                     Case &H3 : Rpc(payload, b)
-                    Case &HE : TransactionRequest(payload, b)
                     Case &H6 : b.Done(&HFD, &H20, 0, 0)   ' attention: acknowledge
                     Case Else
                         Console.Error.WriteLine("unsupported TDS packet type " & type)
@@ -90,8 +88,7 @@ Class Session
     End Function
 
     ' Pooled connection reused: back to the login database; reply starts with the reset ack
-    Private Sub ResetConnection(b As TdsBuffer, rollback As Boolean)
-        If rollback AndAlso inTransaction Then RunSql("ROLLBACK") : inTransaction = False
+    Private Sub ResetConnection(b As TdsBuffer)
         If Not String.Equals(currentDb, loginDb, StringComparison.OrdinalIgnoreCase) Then SwitchDatabase(loginDb, New TdsBuffer(), True)
         b.EnvChange(18, New Byte() {}, New Byte() {})
     End Sub
@@ -112,7 +109,6 @@ Class Session
 
     Private Function Login(p As Byte(), b As TdsBuffer) As Boolean
         Dim dbName = Encoding.Unicode.GetString(p, BitConverter.ToUInt16(p, 68), BitConverter.ToUInt16(p, 70) * 2)
-        If dbName = "" Then dbName = "master"
         If Not SwitchDatabase(dbName, b, True) Then
             b.Done(&HFD, 2, 0, 0)
             Return False
@@ -133,7 +129,7 @@ Class Session
     ' Makes name this connection's database; writes ENVCHANGE, or the SQL Server error when it does not exist
     Private Function SwitchDatabase(name As String, b As TdsBuffer, atLogin As Boolean) As Boolean
         Dim file = SqlBackend.FindDatabase(name)
-        If file Is Nothing AndAlso Not name.Equals("master", StringComparison.OrdinalIgnoreCase) Then
+        If file Is Nothing Then
             If atLogin Then
                 b.Error(4060, 11, "Cannot open database """ & name & """ requested by the login. The login failed.")
             Else
@@ -142,20 +138,12 @@ Class Session
             Return False
         End If
         If db IsNot Nothing Then db.Dispose()
-        db = SqlBackend.Open(If(file, ":memory:"))
-        inTransaction = False
-        Dim newName = If(file Is Nothing, "master", Path.GetFileNameWithoutExtension(file))
-        b.EnvChange(1, newName, If(currentDb, "master"))
+        db = SqlBackend.Open(file)
+        Dim newName = Path.GetFileNameWithoutExtension(file)
+        b.EnvChange(1, newName, If(currentDb, newName))
         currentDb = newName
         Return True
     End Function
-
-    Private Sub RunSql(sql As String)
-        Using cmd = db.CreateCommand()
-            cmd.CommandText = sql
-            cmd.ExecuteNonQuery()
-        End Using
-    End Sub
 
     ' Runs one batch and writes its results; rpc = inside sp_executesql (DONEINPROC, RETURNSTATUS, DONEPROC)
     Private Sub Execute(sql As String, params As List(Of SqliteParameter), b As TdsBuffer, rpc As Boolean)
@@ -314,28 +302,4 @@ Class Session
         Loop
         Return ms.ToArray()
     End Function
-
-    ' Transaction manager request (SqlTransaction): begin, commit, rollback
-    Private Sub TransactionRequest(p As Byte(), b As TdsBuffer)
-        Dim request = BitConverter.ToUInt16(p, SkipHeaders(p))
-        Dim descriptor = BitConverter.GetBytes(CLng(spid))
-        Try
-            Select Case request
-                Case 5
-                    RunSql("BEGIN")
-                    inTransaction = True
-                    b.EnvChange(8, descriptor, New Byte() {})
-                Case 7, 8
-                    inTransaction = False
-                    RunSql(If(request = 7, "COMMIT", "ROLLBACK"))
-                    b.EnvChange(If(request = 7, 9, 10), New Byte() {}, descriptor)
-                Case Else
-                    Throw New NotSupportedException("transaction request " & request & " is not supported")
-            End Select
-            b.Done(&HFD, 0, 0, 0)
-        Catch ex As Exception
-            b.Error(50000, 16, ex.Message)
-            b.Done(&HFD, 2, 0, 0)
-        End Try
-    End Sub
 End Class
