@@ -49,6 +49,10 @@ done
 (cd "$SITE_DIR" && exec env MONO_IOMAP=all fastcgi-mono-server4 /applications=/:. \
     /socket=tcp:127.0.0.1:"$FCGI_PORT") > "$RUN_DIR/fastcgi.log" 2>&1 &
 pids+=($!)
+until (: < /dev/tcp/127.0.0.1/"$FCGI_PORT") 2>/dev/null; do
+    kill -0 "${pids[1]}" 2>/dev/null || { cat "$RUN_DIR/fastcgi.log" >&2; exit 1; }
+    sleep 0.2
+done
 
 cat > "$RUN_DIR/nginx.conf" <<CONF
 daemon off;
@@ -80,6 +84,10 @@ http {
 CONF
 nginx -p "$RUN_DIR" -c "$RUN_DIR/nginx.conf" &
 pids+=($!)
+until (: < /dev/tcp/127.0.0.1/"$WEB_PORT") 2>/dev/null; do
+    kill -0 "${pids[2]}" 2>/dev/null || { cat "$RUN_DIR/nginx.log" >&2; exit 1; }
+    sleep 0.2
+done
 
 echo "Started: http://127.0.0.1:$WEB_PORT/login.aspx"
 wait -n "${pids[@]}" || true

@@ -990,7 +990,7 @@ Fin:
         messageInfo = String.Empty
 
         Dim searchNumbers(2) As Integer
-        Dim searchCodes() As String = Nothing
+        Dim searchCodes() As String = {"町丁目", selectedTownCode, "投票区", codeNumbers(0), "簿冊", codeNumbers(1), "頁", codeNumbers(2)}
         message = ShowList(whereSql, False, False, nPage, searchNumbers, searchCodes, messageInfo, "", "")
 
         If (message.Length > 0) Then

@@ -483,7 +483,7 @@ Public Class sampling
                             ' An interval above the rounding unit is cut down to a multiple of it,
                             ' so 24 with a unit of 10 becomes 20. GetAutoCalcRound must return at
                             ' least 1 here.
-                            If intCount > intRound Then intCount = intCount \ intRound * intRound
+                            If intCount > intRound Then intCount = (intCount \ intRound) * intRound
                             ' A result needing more digits than the target box allows is refused
                             ' rather than written.
                             If intCount >= Math.Pow(10, txtGetSkip.MaxLength) Then

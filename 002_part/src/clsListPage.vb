@@ -1025,7 +1025,7 @@ Public Class clsListPage
         Dim strNumAreaBook As String = String.Empty
         Dim strNumAreaPage As String = String.Empty
         Dim strNumAreaLine As String = String.Empty
-        Dim strHistroryArea As String = Nothing
+        Dim strHistroryArea As ArrayList = Nothing
         Dim strHistroryNumber As String = Nothing
         Dim wLayout As DataTable = Nothing
         Dim intHeadersRowsCount As Int32 = 0
@@ -1044,7 +1044,7 @@ Public Class clsListPage
                     strNumAreaBook = DirectCast(Session.Contents(NAME_NUM_AREA_BOOK), String)
                     strNumAreaPage = DirectCast(Session.Contents(NAME_NUM_AREA_PAGE), String)
                 Case 1
-                    strHistroryArea = DirectCast(Session.Contents(NAME_HISTORY_AREA), String)
+                    strHistroryArea = DirectCast(Session.Contents(NAME_HISTORY_AREA), ArrayList)
                     strHistroryNumber = DirectCast(Session.Contents(NAME_HISTORY_NUMBER), String)
                     strLastBookFind = DirectCast(Session.Contents(NAME_LAST_BOOK_FIND), String)
                     strLastPageFind = DirectCast(Session.Contents(NAME_LAST_PAGE_FIND), String)
@@ -1633,6 +1633,7 @@ Public Class clsListPage
             mListSave = New ArrayList
             mListPage = 0
             mListDataCount = 0
+            Session.Remove(NAME_LIST_ALL_DATA)
 
             For iCount As Integer = 0 To intUsedCode.Length - 1
                 Dim datChanges As DataTable = Nothing
@@ -2050,14 +2051,17 @@ Public Class clsListPage
         Next
         dtlData.AcceptChanges()
 
-        ' The kept table, the mark texts and the reason table go to the session because
-        ' FilteringDataPerPage and EditMainListPageData read them back on later page changes.
-        Session.Add(NAME_LIST_ALL_DATA, dtlData.Copy)
+        ' The kept rows, after those of the ledgers read before in this ShowList, the mark texts and
+        ' the reason table go to the session because FilteringDataPerPage and EditMainListPageData
+        ' read them back on later page changes.
+        Dim dtlAll As DataTable = dtlData.Copy
+        If Session.Contents(NAME_LIST_ALL_DATA) IsNot Nothing Then dtlAll = CType(Session.Contents(NAME_LIST_ALL_DATA), DataTable) : dtlAll.Merge(dtlData)
+        Session.Add(NAME_LIST_ALL_DATA, dtlAll)
         Session.Add(NAME_LIST_MARKTEXT, strMarkText)
 
         Session.Add(NAME_LIST_DTLCHANGES, dtlChanges.Copy)
 
-        FilteringDataPerPage(0, dtlData)
+        FilteringDataPerPage(0, dtlAll)
         BindMainList()
 
         Return returnMsg

@@ -15,7 +15,7 @@ Public Class LoginTests
         Dim browser As New Browser(mSite)
         browser.SignIn(way, "634")
         Assert.Equal(page, browser.Url.AbsolutePath)
-        Assert.Contains("登録選挙人名簿", browser.Html)
+        Assert.Contains("id=""btnConfirmOk""", browser.Html)
     End Sub
 
     <Fact>

@@ -37,7 +37,7 @@ Public Class Site
         SqlPort = FreePort()
         Dim configPort As Integer = If(unreachableDatabase, FreePort(), SqlPort)
         Dim config As String = Path.Combine(SiteDir, "web.config")
-        File.WriteAllText(config, Text.RegularExpressions.Regex.Replace(File.ReadAllText(config), "127\.0\.0\.1,\d+", "127.0.0.1," & configPort))
+        File.WriteAllText(config, EditConfig(Text.RegularExpressions.Regex.Replace(File.ReadAllText(config), "127\.0\.0\.1,\d+", "127.0.0.1," & configPort)))
 
         Dim info As New ProcessStartInfo("bash", Path.Combine(root, "start.sh")) With {
             .UseShellExecute = False, .RedirectStandardOutput = True}
@@ -55,6 +55,11 @@ Public Class Site
         If line Is Nothing Then Throw New InvalidOperationException("start.sh did not start; see " & mWorkDir)
         BaseUrl = line.Substring("Started: ".Length).Replace("login.aspx", "")
     End Sub
+
+    ''' <summary>A derived site may change web.config's text before the program starts.</summary>
+    Protected Overridable Function EditConfig(config As String) As String
+        Return config
+    End Function
 
     Private Shared Function FreePort() As Integer
         Dim listener As New TcpListener(IPAddress.Loopback, 0)
@@ -95,4 +100,18 @@ Public Class UnreachableSite
     Public Sub New()
         MyBase.New(True)
     End Sub
+End Class
+
+''' <summary>The program with LimitRowCount 4: two people (two header rows each) per list page.</summary>
+Public Class SmallPageSite
+    Inherits Site
+
+    Protected Overrides Function EditConfig(config As String) As String
+        Return config.Replace("<appSettings>", "<appSettings><add key=""LimitRowCount"" value=""4"" />")
+    End Function
+End Class
+
+<CollectionDefinition("SmallPages")>
+Public Class SmallPagesCollection
+    Implements ICollectionFixture(Of SmallPageSite)
 End Class
