@@ -39,7 +39,7 @@
                 <br />
                 <asp:Button ID="btnClear" runat="server" Text="クリア" />
                 <asp:Button ID="btnPause" runat="server" Text="中断" />
-                <asp:Button ID="btnEnd" runat="server" Text="終了" OnClientClick="return listEnd();" />
+                <input type="button" value="終了" onclick="return listEnd();" />
                 <asp:Panel ID="pnlListMovePage" runat="server">
                     <asp:Button ID="btnListPagePrev" runat="server" Text="前" />
                     <asp:Button ID="btnListPageNext" runat="server" Text="次" />

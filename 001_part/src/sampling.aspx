@@ -1,4 +1,5 @@
 <%@ Page AutoEventWireup="false" EnableEventValidation="false" CodeBehind="sampling.aspx.vb" Inherits="sampling" %>
+<%-- Event validation is off: Mono's RadioButton checks the sex group's posted value even when クリア has unchecked all three. --%>
 <!DOCTYPE html>
 <html>
 <head runat="server">
