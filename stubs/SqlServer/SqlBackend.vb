@@ -43,7 +43,7 @@ Module SqlBackend
         Return Convert.ToString(v, CultureInfo.InvariantCulture).TrimEnd(DateMarker)
     End Function
 
-    ' Deletes <DataDir>/<name>.db, creates it afresh and runs the given T-SQL script files in it (USE batches are skipped)
+    ' Deletes <DataDir>/<name>.db, creates it afresh and runs the given T-SQL script files in it
     Sub CreateDatabase(name As String, files As String())
         For Each script In files
             If Not File.Exists(script) Then Throw New FileNotFoundException("no such file: " & script)
@@ -58,7 +58,7 @@ Module SqlBackend
                 Dim n = 0
                 For Each batch In SplitBatches(File.ReadAllText(script))
                     n += 1
-                    If batch.Trim() = "" OrElse UseTarget(batch) IsNot Nothing Then Continue For
+                    If batch.Trim() = "" Then Continue For
                     Try
                         Using cmd = conn.CreateCommand()
                             cmd.CommandText = Translate(batch)
@@ -109,9 +109,9 @@ Module SqlBackend
         For Each m As Match In Regex.Matches(masked, "'\s*(\+)")
             edits.Add((m.Groups(1).Index, 1, "||"))
         Next
-        For Each m As Match In Regex.Matches(masked, "\bSELECT\s+(TOP\s*(?:\(\s*(\d+)\s*\)|(?<=\s)(\d+)\b)\s*)", RegexOptions.IgnoreCase)
+        For Each m As Match In Regex.Matches(masked, "\bSELECT\s+(TOP\s+(\d+)\s+)", RegexOptions.IgnoreCase)
             Dim top = m.Groups(1)
-            Dim limit = "LIMIT " & m.Groups(2).Value & m.Groups(3).Value
+            Dim limit = "LIMIT " & m.Groups(2).Value
             edits.Add((top.Index, top.Length, ""))
             Dim semi = masked.IndexOf(";"c, top.Index)
             edits.Add(If(semi < 0, (masked.Length, 0, ControlChars.Lf & limit), (semi, 0, " " & limit)))
