@@ -35,13 +35,14 @@ trap cleanup EXIT
 trap 'exit 0' INT TERM
 
 mkdir -p "$RUN_DIR" "$SITE_DIR/output"
+chmod a+rx "$RUN_DIR" # nginx's workers (nobody, under root) keep request bodies here
 D="$ROOT/db" S="$ROOT/stubs/SqlServer/sample"
 dotnet "$ROOT/stubs/SqlServer/bin/SqlServer.dll" "$SQL_PORT" "$RUN_DIR/data" \
     "COMMON=$D/sencom.sql,$D/common.sql,$S/sencom.sql,$S/common.sql" \
     "ELECTOR1=$D/sencom.sql,$D/register.sql,$S/sencom.sql,$S/register1.sql" \
     "ELECTOR2=$D/sencom.sql,$D/register.sql,$S/sencom.sql,$S/register2.sql" > "$RUN_DIR/sql.log" 2>&1 &
 pids+=($!)
-until grep -q "listening" "$RUN_DIR/sql.log"; do
+until grep -qs "listening" "$RUN_DIR/sql.log"; do
     kill -0 "${pids[0]}" 2>/dev/null || { cat "$RUN_DIR/sql.log" >&2; exit 1; }
     sleep 0.2
 done

@@ -1502,7 +1502,7 @@ Public Class clsListPage
         pList.DataSource = pTable
         pList.DataBind()
 
-        If 0 < pTable.Rows.Count And pList.SelectedIndex = -1 Then
+        If 0 < pTable.Rows.Count And (pList.SelectedIndex = -1 Or pList.Rows.Count <= pList.SelectedIndex) Then
             pList.SelectedIndex = 0
             If intIndex = TABLE_AREA_町丁目 Then mTownSelectedIndex.Value = "0" Else mWardSelectedIndex.Value = "0"
         End If
@@ -1882,6 +1882,7 @@ Public Class clsListPage
         Dim datCount As Integer
 
         Dim bolViewSave As Boolean() 'データを表示させるか否か
+        Dim lstSaved As New List(Of DataRow) ' the rows whose entries were saved, in walk order
         Dim intViewFlag As Integer() 'データを表示させるか否か
 
         Dim FormatJP As DateTimeFormatInfo
@@ -1982,6 +1983,7 @@ Public Class clsListPage
                     bolResult = mListDataCount < intLimitDataCount
                     If bolResult Then
                         ShowList_SetList_SaveEmptyRow(dtlData.Rows(iTableIndex))
+                        lstSaved.Add(dtlData.Rows(iTableIndex))
                         mListDataCount += 1
                     End If
                 End If
@@ -2011,6 +2013,7 @@ Public Class clsListPage
                 If bolResult Then
                     ShowList_SetList_SetTranslate(dtlData.Rows(iTableIndex), dtlTown, dvwTown, dtlTrans, dvwTrans)
                     ShowList_SetList_SaveDataRow(dtlData.Rows(iTableIndex), strMarkText, dtlChanges, FormatJP, FormatGG)
+                    lstSaved.Add(dtlData.Rows(iTableIndex))
                     mListDataCount += 1
                 End If
                 '表示対象
@@ -2036,8 +2039,9 @@ Public Class clsListPage
 
         ' After the walk, EMPTY rows stay but carry "*EMPTY*" in column 0, which
         ' EditMainListPageData uses to blank them. NONE rows, and displayable rows that were not
-        ' picked, are deleted. FilteringDataPerPage pairs the surviving rows, in table order, with
-        ' the saved entries page by page.
+        ' picked, are deleted. FilteringDataPerPage pairs the surviving rows, kept in the order the
+        ' walk saved them (a wrapped sampling walk is not in table order), with the saved entries
+        ' page by page.
         For iRowCount As Integer = 0 To intViewFlag.Length - 1
             If intViewFlag(iRowCount) = FLAG_VIEW_EMPTY Then
                 dtlData.Rows(iRowCount)(0) = "*EMPTY*"
@@ -2050,6 +2054,9 @@ Public Class clsListPage
             End If
         Next
         dtlData.AcceptChanges()
+        Dim dtlWalk As DataTable = dtlData.Clone
+        For Each dtrSaved As DataRow In lstSaved : dtlWalk.ImportRow(dtrSaved) : Next
+        dtlData = dtlWalk
 
         ' The kept rows, after those of the ledgers read before in this ShowList, the mark texts and
         ' the reason table go to the session because FilteringDataPerPage and EditMainListPageData

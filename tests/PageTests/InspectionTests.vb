@@ -118,6 +118,21 @@ Public Class InspectionTests
     End Sub
 
     <Fact>
+    Public Sub TownChoiceKeptPastTheNarrowedListFallsBackToItsFirstRow()
+        Dim browser As New Browser(mSite)
+        browser.SignIn(1, "634")
+        browser.Click("btnSelectTown")
+        browser.Click("btnSelectDecisionTown", Fields("hidTownSelectedIndex", "3"))
+        browser.Click("btnSelectWard")
+        browser.Click("btnSelectDecisionWard")
+        ' Ward 02 holds two towns; the kept index 3 is past them.
+        browser.Click("btnSelectTown")
+        browser.Click("btnSelectDecisionTown")
+        Assert.Equal("000201", browser.Field("txtTownCode"))
+        Assert.Equal("中央一丁目", browser.Field("txtTownName"))
+    End Sub
+
+    <Fact>
     Public Sub NumberPanelShowsTheRangeAndWritesTheNumberBack()
         Dim browser As New Browser(mSite)
         browser.SignIn(1, "634")

@@ -234,4 +234,18 @@ Public Class SamplingPagingTests
         browser.Click("btnListPagePrev")
         Assert.Equal(SamplingTests.Drawn.Skip(2).Take(2), SamplingTests.Names(browser))
     End Sub
+
+    <Fact>
+    Public Sub WrappedDrawLogsThePeopleEachPageShows()
+        Dim browser As Browser = SamplingTests.SignedIn(mSite, "smp-wrap")
+        ' 38 people, start 35 every 3: rows 35 and 38, then 3, 6 and 9 after wrapping.
+        browser.Click("btnSearch", SamplingTests.F("txtGetCount=5;txtGetStart=35;txtGetSkip=3"))
+        Dim count As Integer = CInt(mSite.Query("COMMON", "SELECT l_erenban FROM E_SENLOG WHERE l_userid = 'smp-wrap';")(0))
+        Dim log As String = Path.Combine(mSite.SiteDir, "log", "20261201_003_" & count.ToString("000") & ".log")
+        Dim logged As String() = File.ReadAllLines(log, Text.Encoding.GetEncoding("shift_jis")).Select(
+            Function(line) line.Split(","c).Reverse().Take(4).Reverse().ToArray()).Select(
+            Function(key) CStr(mSite.Query("ELECTOR1", String.Format("SELECT d_kanji FROM E_SENDAI WHERE d_tou = '{0}' AND d_bo = '{1}' AND d_pj = '{2}' AND d_gyo = '{3}';", key))(0))).ToArray()
+        Assert.Equal(2, logged.Length)
+        Assert.Equal(SamplingTests.Names(browser), logged)
+    End Sub
 End Class

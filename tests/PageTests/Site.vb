@@ -42,7 +42,6 @@ Public Class Site
         Dim info As New ProcessStartInfo("bash", Path.Combine(root, "start.sh")) With {
             .UseShellExecute = False, .RedirectStandardOutput = True}
         info.EnvironmentVariables("SITE_DIR") = SiteDir
-        info.EnvironmentVariables("RUN_DIR") = Path.Combine(mWorkDir, "run")
         info.EnvironmentVariables("WEB_PORT") = FreePort().ToString
         info.EnvironmentVariables("FCGI_PORT") = FreePort().ToString
         info.EnvironmentVariables("SQL_PORT") = SqlPort.ToString
