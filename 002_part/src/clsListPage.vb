@@ -1882,7 +1882,7 @@ Public Class clsListPage
         Dim datCount As Integer
 
         Dim bolViewSave As Boolean() 'データを表示させるか否か
-        Dim lstSaved As New List(Of DataRow) ' the rows whose entries were saved, in walk order
+        Dim lstSaved As New List(Of Integer) ' the rows whose entries were saved, in walk order
         Dim intViewFlag As Integer() 'データを表示させるか否か
 
         Dim FormatJP As DateTimeFormatInfo
@@ -1983,7 +1983,7 @@ Public Class clsListPage
                     bolResult = mListDataCount < intLimitDataCount
                     If bolResult Then
                         ShowList_SetList_SaveEmptyRow(dtlData.Rows(iTableIndex))
-                        lstSaved.Add(dtlData.Rows(iTableIndex))
+                        lstSaved.Add(iTableIndex)
                         mListDataCount += 1
                     End If
                 End If
@@ -2013,7 +2013,7 @@ Public Class clsListPage
                 If bolResult Then
                     ShowList_SetList_SetTranslate(dtlData.Rows(iTableIndex), dtlTown, dvwTown, dtlTrans, dvwTrans)
                     ShowList_SetList_SaveDataRow(dtlData.Rows(iTableIndex), strMarkText, dtlChanges, FormatJP, FormatGG)
-                    lstSaved.Add(dtlData.Rows(iTableIndex))
+                    lstSaved.Add(iTableIndex)
                     mListDataCount += 1
                 End If
                 '表示対象
@@ -2037,25 +2037,16 @@ Public Class clsListPage
             WriteSaveData(CType(mListSave(mListPage), ArrayList))
         End If
 
-        ' After the walk, EMPTY rows stay but carry "*EMPTY*" in column 0, which
-        ' EditMainListPageData uses to blank them. NONE rows, and displayable rows that were not
-        ' picked, are deleted. FilteringDataPerPage pairs the surviving rows, kept in the order the
-        ' walk saved them (a wrapped sampling walk is not in table order), with the saved entries
-        ' page by page.
-        For iRowCount As Integer = 0 To intViewFlag.Length - 1
-            If intViewFlag(iRowCount) = FLAG_VIEW_EMPTY Then
-                dtlData.Rows(iRowCount)(0) = "*EMPTY*"
-            ElseIf intViewFlag(iRowCount) = FLAG_VIEW_NONE Then
-                dtlData.Rows(iRowCount).Delete()
-            Else
-                If bolViewSave(iRowCount) = False Then
-                    dtlData.Rows(iRowCount).Delete()
-                End If
-            End If
-        Next
-        dtlData.AcceptChanges()
+        ' After the walk only the rows whose entries were saved stay, in the order the walk saved
+        ' them (a wrapped sampling walk is not in table order), so that FilteringDataPerPage pairs
+        ' them with the saved entries page by page. EMPTY rows carry "*EMPTY*" in column 0, which
+        ' EditMainListPageData uses to blank them.
         Dim dtlWalk As DataTable = dtlData.Clone
-        For Each dtrSaved As DataRow In lstSaved : dtlWalk.ImportRow(dtrSaved) : Next
+        For Each iRowCount As Integer In lstSaved
+            If intViewFlag(iRowCount) = FLAG_VIEW_EMPTY Then dtlData.Rows(iRowCount)(0) = "*EMPTY*"
+            dtlWalk.ImportRow(dtlData.Rows(iRowCount))
+        Next
+        dtlWalk.AcceptChanges()
         dtlData = dtlWalk
 
         ' The kept rows, after those of the ledgers read before in this ShowList, the mark texts and

@@ -37,8 +37,8 @@ Public Class SamplingTests
         Return browser.Text(row).Replace(ChrW(160), " ")
     End Function
 
-    Private Function InspectCount(user As String) As String
-        Return CInt(mSite.Query("COMMON", "SELECT l_erenban FROM E_SENLOG WHERE l_userid = '" & user & "';")(0)).ToString("000")
+    Friend Shared Function InspectCount(site As Site, user As String) As String
+        Return CInt(site.Query("COMMON", "SELECT l_erenban FROM E_SENLOG WHERE l_userid = '" & user & "';")(0)).ToString("000")
     End Function
 
     <Fact>
@@ -87,7 +87,7 @@ Public Class SamplingTests
         Assert.DoesNotContain("id=""trAge""", browser.Html)
 
         Dim logDir As String = Path.Combine(mSite.SiteDir, "log")
-        Dim name As String = "20261201_003_" & InspectCount("smp-draw") & ".log"
+        Dim name As String = "20261201_003_" & InspectCount(mSite, "smp-draw") & ".log"
         Dim sjis As Text.Encoding = Text.Encoding.GetEncoding("shift_jis")
         Dim listed As String() = File.ReadAllLines(Path.Combine(logDir, name), sjis)
         Assert.Equal(5, listed.Length)
@@ -142,7 +142,7 @@ Public Class SamplingTests
         Assert.Equal("氏名", sheet.GetRow(1).GetCell(1).StringCellValue)
         Assert.Equal("ﾔﾏﾀﾞ ﾀﾛｳ", sheet.GetRow(2).GetCell(1).StringCellValue)
         Assert.Equal(Drawn, Enumerable.Range(0, 5).Select(Function(i) sheet.GetRow(3 + 2 * i).GetCell(1).StringCellValue).ToArray())
-        Dim saved As String = Path.Combine(mSite.SiteDir, "output", "20261201_003_" & InspectCount("smp-xls") & "_0001.xlsx")
+        Dim saved As String = Path.Combine(mSite.SiteDir, "output", "20261201_003_" & InspectCount(mSite, "smp-xls") & "_0001.xlsx")
         Assert.Equal(bytes, File.ReadAllBytes(saved))
     End Sub
 
@@ -240,8 +240,7 @@ Public Class SamplingPagingTests
         Dim browser As Browser = SamplingTests.SignedIn(mSite, "smp-wrap")
         ' 38 people, start 35 every 3: rows 35 and 38, then 3, 6 and 9 after wrapping.
         browser.Click("btnSearch", SamplingTests.F("txtGetCount=5;txtGetStart=35;txtGetSkip=3"))
-        Dim count As Integer = CInt(mSite.Query("COMMON", "SELECT l_erenban FROM E_SENLOG WHERE l_userid = 'smp-wrap';")(0))
-        Dim log As String = Path.Combine(mSite.SiteDir, "log", "20261201_003_" & count.ToString("000") & ".log")
+        Dim log As String = Path.Combine(mSite.SiteDir, "log", "20261201_003_" & SamplingTests.InspectCount(mSite, "smp-wrap") & ".log")
         Dim logged As String() = File.ReadAllLines(log, Text.Encoding.GetEncoding("shift_jis")).Select(
             Function(line) line.Split(","c).Reverse().Take(4).Reverse().ToArray()).Select(
             Function(key) CStr(mSite.Query("ELECTOR1", String.Format("SELECT d_kanji FROM E_SENDAI WHERE d_tou = '{0}' AND d_bo = '{1}' AND d_pj = '{2}' AND d_gyo = '{3}';", key))(0))).ToArray()
