@@ -532,7 +532,7 @@ Partial Public Class inspection
 
         If (bSuccess) Then
             message = SetFlagDirectSearch(sqlConnection)
-            bSuccess = (allShowAndUseKeys IsNot Nothing)
+            bSuccess = (message.Length = 0)
         End If
 
         If (bSuccess) Then
@@ -574,7 +574,7 @@ Partial Public Class inspection
             ReDim minNumber(2)
             minNumber(0) = 0
             minNumber(1) = 1
-            minNumber(1) = 1
+            minNumber(2) = 1
 
             Dim sqlCommand As String
             ' TOP 1 over distinct ward/book/page groups returns the single neighbouring triple.

@@ -1582,6 +1582,9 @@ Partial Public Class personal
 
             For Move = 0 To 1
 
+                ''戻り方向の検索で台帳を参照できなかった場合は進み方向を検索しない
+                If (Not biFlg) Then Exit For
+
                 KeyMinus = intEntryIndex
 
                 If Move = 0 Then

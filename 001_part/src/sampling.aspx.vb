@@ -135,6 +135,7 @@ Public Class sampling
             If wValidate Then
                 'リストレイアウトテーブルの参照
                 wErrorMessage = MyBase.SetListLayout(wConnection, 2)
+                wValidate = (wErrorMessage.Length = 0)
             End If
             '使用テーブルtを選択する WE_CTである
             If wValidate Then

@@ -119,8 +119,8 @@ Public Class CustomItemTemplate
         i = CInt(CType(sender, Label).ID.Replace("Label", ""))
 
 
-        ' グリッド上の行に正しいデータ値を設定します
-        ctrl.Text = CType(container.DataItem, DataRowView)(ItemInfoDt.Rows(i - 1).Item("FieldName").ToString()).ToString
+        ' グリッド上の行に正しいデータ値を設定します (encoded: the value is text, not markup)
+        ctrl.Text = System.Web.HttpUtility.HtmlEncode(CType(container.DataItem, DataRowView)(ItemInfoDt.Rows(i - 1).Item("FieldName").ToString()).ToString)
 
         ' An empty value still renders a space, so the label keeps its line and the stack stays
         ' aligned with the header.

@@ -259,10 +259,8 @@ Public Class clsBasePage
 
         '画面表示項目を常に空にする
         Dim strWebFormName As String = CType(sender, Page).GetType.Name
-        ' SetNoStore applies to every page, including the sampling page. ASP.NET names the
-        ' compiled class of sampling.aspx "sampling_aspx", so renaming the page silently drops the
-        ' special case.
-        Response.Cache.SetNoStore()
+        ' ASP.NET names the compiled class of sampling.aspx "sampling_aspx", so renaming the page
+        ' silently drops the special case.
         '標本台帳表示プロセスのキャッシュ設定
         If strWebFormName.Equals("sampling_aspx") Then
             Response.Cache.SetExpires(DateTime.Now.AddSeconds(5))
@@ -272,6 +270,7 @@ Public Class clsBasePage
             Response.Cache.SetValidUntilExpires(True)
         Else
             ' Every other page is kept out of client caches and the server output cache.
+            Response.Cache.SetNoStore()
             Response.Cache.SetCacheability(HttpCacheability.NoCache)
             Response.Cache.SetNoServerCaching()
         End If

@@ -566,7 +566,7 @@ Public Class clsListPage
             mListDataCount = 0
             If mListSave IsNot Nothing Then
                 For i As Integer = 0 To mListSave.Count - 1
-                    mListDataCount = mListDataCount + CType(mListSave(i), ArrayList).Count
+                    mListDataCount = mListDataCount + CType(mListSave(i), ArrayList).Count \ 2
                 Next
             End If
 
@@ -865,44 +865,44 @@ Public Class clsListPage
             intFlagShow(i) = 0
         Next
 
-        ' Find returns a position in the view sorted by Code, and that position is used as a row
-        ' index on sqlTable. This relies on the query already returning rows in Code order.
+        ' Find returns a position in the view sorted by Code, so the row is read through the view:
+        ' the query orders the codes as text, where '11' comes before '2'.
         pFind = sqlDataView.Find(1S)
-        If pFind >= 0 Then TryIntegerParse(sqlTable.Rows(pFind)("Value").ToString, dtfGG, intFlagShow(0))
+        If pFind >= 0 Then TryIntegerParse(sqlDataView(pFind)("Value").ToString, dtfGG, intFlagShow(0))
 
         pFind = sqlDataView.Find(2S)
-        If pFind >= 0 Then TryIntegerParse(sqlTable.Rows(pFind)("Value").ToString, dtfGG, intFlagShow(1))
+        If pFind >= 0 Then TryIntegerParse(sqlDataView(pFind)("Value").ToString, dtfGG, intFlagShow(1))
 
         pFind = sqlDataView.Find(3S)
-        If pFind >= 0 Then TryIntegerParse(sqlTable.Rows(pFind)("Value").ToString, dtfGG, intFlagShow(2))
+        If pFind >= 0 Then TryIntegerParse(sqlDataView(pFind)("Value").ToString, dtfGG, intFlagShow(2))
 
         pFind = sqlDataView.Find(4S)
-        If pFind >= 0 Then TryIntegerParse(sqlTable.Rows(pFind)("Value").ToString, dtfGG, intFlagShow(3))
+        If pFind >= 0 Then TryIntegerParse(sqlDataView(pFind)("Value").ToString, dtfGG, intFlagShow(3))
 
         If bolOnlyFlagShow = False Then
             pMaxPage = Integer.MinValue
             pFind = sqlDataView.Find(11S)
-            If pFind >= 0 Then TryIntegerParse(sqlTable.Rows(pFind)("Value").ToString, dtfGG, pMaxPage)
+            If pFind >= 0 Then TryIntegerParse(sqlDataView(pFind)("Value").ToString, dtfGG, pMaxPage)
 
             pDirListLog = Nothing
             pFind = sqlDataView.Find(41S)
-            If pFind >= 0 AndAlso IsDBNull(sqlTable.Rows(pFind)("Value")) = False Then pDirListLog = sqlTable.Rows(pFind)("Value").ToString
+            If pFind >= 0 AndAlso IsDBNull(sqlDataView(pFind)("Value")) = False Then pDirListLog = sqlDataView(pFind)("Value").ToString
 
             pDateStyle = FLAG_DATE_ONECHAR_DOT
             pFind = sqlDataView.Find(71S)
-            If pFind >= 0 AndAlso IsDBNull(sqlTable.Rows(pFind)("Value")) = False Then TryIntegerParse(sqlTable.Rows(pFind)("Value").ToString, dtfGG, pDateStyle)
+            If pFind >= 0 AndAlso IsDBNull(sqlDataView(pFind)("Value")) = False Then TryIntegerParse(sqlDataView(pFind)("Value").ToString, dtfGG, pDateStyle)
 
             pUseBookNumber = 1
             pFind = sqlDataView.Find(81S)
-            If pFind >= 0 AndAlso IsDBNull(sqlTable.Rows(pFind)("Value")) = False Then TryIntegerParse(sqlTable.Rows(pFind)("Value").ToString, dtfGG, pUseBookNumber)
+            If pFind >= 0 AndAlso IsDBNull(sqlDataView(pFind)("Value")) = False Then TryIntegerParse(sqlDataView(pFind)("Value").ToString, dtfGG, pUseBookNumber)
 
             pUseTownCode = 1
             pFind = sqlDataView.Find(82S)
-            If pFind >= 0 AndAlso IsDBNull(sqlTable.Rows(pFind)("Value")) = False Then TryIntegerParse(sqlTable.Rows(pFind)("Value").ToString, dtfGG, pUseTownCode)
+            If pFind >= 0 AndAlso IsDBNull(sqlDataView(pFind)("Value")) = False Then TryIntegerParse(sqlDataView(pFind)("Value").ToString, dtfGG, pUseTownCode)
 
             pUseAddCodeEda = 1
             pFind = sqlDataView.Find(83S)
-            If pFind >= 0 AndAlso IsDBNull(sqlTable.Rows(pFind)("Value")) = False Then TryIntegerParse(sqlTable.Rows(pFind)("Value").ToString, dtfGG, pUseAddCodeEda)
+            If pFind >= 0 AndAlso IsDBNull(sqlDataView(pFind)("Value")) = False Then TryIntegerParse(sqlDataView(pFind)("Value").ToString, dtfGG, pUseAddCodeEda)
 
         End If
 
@@ -1270,6 +1270,8 @@ Public Class clsListPage
         strSql &= " ORDER BY [l_row] ASC, [l_col] ASC;"
 
         Dim wListLayout As DataTable = GetTable(strSql, pConnection, strErr)
+        If wListLayout Is Nothing Then Return strErr
+        If wListLayout.Rows.Count = 0 Then Return "リストレイアウトが設定されていません。"
 
         Dim drwMaxRow() As DataRow = wListLayout.Select("l_row = MAX(l_row) ")
         Dim wListHeadersRowsCount As Int32 = CInt(drwMaxRow(0)("l_row"))
@@ -1948,6 +1950,9 @@ Public Class clsListPage
                     End Select
                 End If
             Next
+            ' A NONE row saves nothing, and a walk whose step shares a factor with the row count
+            ' may never land on it, so it is left out of datCount from the start.
+            If intViewFlag(iRowCount) = FLAG_VIEW_NONE Then datCount -= 1
         Next
 
         '表示終了位置（最大件数）をデータ数に合わせる
@@ -1975,8 +1980,8 @@ Public Class clsListPage
             iTableIndex = datStart
 
             ' A landing on a row that must not be shown is still used up. FLAG_VIEW_EMPTY saves a
-            ' blank entry, FLAG_VIEW_NONE saves nothing, and datCount drops by one so the loop
-            ' bound shrinks with it.
+            ' blank entry and datCount drops by one so the loop bound shrinks with it;
+            ' FLAG_VIEW_NONE saves nothing and is already out of datCount.
             If bolViewSave(iTableIndex) = False And (Not intViewFlag(iTableIndex) = FLAG_VIEW_DISPLAY) Then
                 If intViewFlag(iTableIndex) = FLAG_VIEW_EMPTY Then
                     '空白データ作成
@@ -1989,7 +1994,7 @@ Public Class clsListPage
                 End If
                 If bolResult Then
                     bolViewSave(iTableIndex) = True
-                    datCount -= 1
+                    If intViewFlag(iTableIndex) = FLAG_VIEW_EMPTY Then datCount -= 1
                 End If
             End If
 
@@ -2325,7 +2330,7 @@ Public Class clsListPage
             For numRow As Integer = 0 To wSampleTable.Rows.Count - 1
                 ShowList_SetList_SaveDataRow(wSampleTable.Rows(numRow), Nothing, datChanges, dtfFormatJP, dtfFormatGG)
             Next
-            WriteSaveData(CType(mListSave(mListPage), ArrayList))
+            If mListSave.Count > 0 Then WriteSaveData(CType(mListSave(mListPage), ArrayList))
 
             FilteringDataPerPage(0, wSampleTable)
             BindMainList()

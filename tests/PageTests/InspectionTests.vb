@@ -73,6 +73,39 @@ Public Class InspectionTests
     End Sub
 
     <Fact>
+    Public Sub ListShowsAFieldWithAngleBracketsAsItsText()
+        mSite.Query("ELECTOR1", "UPDATE E_SENDAI SET d_gad2 = '本町ビル<北館>' WHERE d_kojin = '10000000001';")
+        Try
+            Dim browser As New Browser(mSite)
+            browser.SignIn(1, "634")
+            browser.Click("btnSearch", Fields("txtWardCode", "1"))
+            Assert.EndsWith(" 本町ビル<北館>", ListRows(browser.Html)(0))
+        Finally
+            mSite.Query("ELECTOR1", "UPDATE E_SENDAI SET d_gad2 = NULL WHERE d_kojin = '10000000001';")
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub SettingCodesWithoutLeadingZerosHideAndBlankTheSameRows()
+        ' As text, '1' to '4' sort among '11', '41' and the other codes, not in number order.
+        For code As Integer = 1 To 4
+            mSite.Query("COMMON", String.Format("UPDATE SENCOM SET c_key = '{0}' WHERE c_id = '90' AND c_key = '0{0}';", code))
+        Next
+        Try
+            Dim browser As New Browser(mSite)
+            browser.SignIn(1, "634")
+            browser.Click("btnSearch", Fields("txtWardCode", "1"))
+            Dim rows As List(Of String) = ListRows(browser.Html)
+            Assert.Equal(4, rows.Count)
+            Assert.Equal("", rows(3))
+        Finally
+            For code As Integer = 1 To 4
+                mSite.Query("COMMON", String.Format("UPDATE SENCOM SET c_key = '0{0}' WHERE c_id = '90' AND c_key = '{0}';", code))
+            Next
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub MovesFillTheNeighbourAndShowItsListOrGiveAMessage()
         Dim browser As New Browser(mSite)
         Dim logDir As String = Path.Combine(mSite.SiteDir, "log")

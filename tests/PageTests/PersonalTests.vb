@@ -153,6 +153,21 @@ Public Class PersonalTests
     End Sub
 
     <Fact>
+    Public Sub DetailsShowTheErrorWhenANewerRegisterCannotBeOpened()
+        ' Election 3 has no register database yet.
+        mSite.Query("COMMON", "INSERT INTO E_SENJYO (j_renban, j_tday, j_del) VALUES (3, '20260101', NULL);")
+        Try
+            Dim browser As New Browser(mSite)
+            browser.SignIn(2, "634", 2)
+            Search(browser, "txtName", "ﾅｶﾑﾗ")
+            Click(browser, "btnDetails")
+            Assert.Contains("ELECTOR3", browser.Text("lblDBErrorMsg"))
+        Finally
+            mSite.Query("COMMON", "DELETE FROM E_SENJYO WHERE j_renban = 3;")
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub ConditionsFromAListPostedAgainAfterDetailsKeepTheLayout()
         Dim browser As New Browser(mSite)
         browser.SignIn(2, "634")

@@ -97,6 +97,27 @@ Public Class SamplingTests
         Assert.EndsWith(",[性別],全員,[町丁目],,[番地],,[号],,[枝番],,[投票区],,[転出者を除く],無,[初めて名簿に載った人のみ],無,[抽出人数],5,[抽出間隔],2,[抽出開始],1,[全員表示],無", condition)
     End Sub
 
+    <Fact>
+    Public Sub DrawOfMoreThanTheShownPeopleListsEachOfThemOnce()
+        ' Every 2nd from 1 lands on odd rows only; the hidden DV row 4 is never landed on.
+        Dim browser As Browser = SignedIn(mSite, "634")
+        browser.Click("btnSearch", F("txtGetCount=39;txtGetStart=1;txtGetSkip=2"))
+        Assert.Contains("該当件数：38件", browser.Html)
+    End Sub
+
+    <Fact>
+    Public Sub OpenShowsTheErrorViewWhenTheLayoutCannotBeRead()
+        mSite.Query("COMMON", "ALTER TABLE E_SENLAY RENAME TO E_SENLAY_AWAY;")
+        Try
+            Dim browser As New Browser(mSite)
+            browser.SignIn(3, "634")
+            Assert.Contains("E_SENLAY", browser.Text("lblDBErrorMsg"))
+            Assert.DoesNotContain("id=""btnSearch""", browser.Html)
+        Finally
+            mSite.Query("COMMON", "ALTER TABLE E_SENLAY_AWAY RENAME TO E_SENLAY;")
+        End Try
+    End Sub
+
     <Theory>
     <InlineData("txtAge1=昭和61年12月15日;txtAge2=平成8年12月15日;grpSex=rdoSexOnlyF", 3, "trAge", "生年月日昭和61年12月15日～平成8年12月15日")>
     <InlineData("txtAge1=昭和61年;txtAge2=平成8年12月", 10, "trAge", "生年月日昭和61年～平成8年12月")>
