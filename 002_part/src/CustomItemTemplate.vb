@@ -60,32 +60,32 @@ Public Class CustomItemTemplate
 
             Case ListItemType.Item
 
-                Dim _textboxID As Label
+                Dim lblItem As Label
 
                 For i = 0 To ItemInfoDt.Rows.Count - 1
                     ' ListItemType.Item
-                    _textboxID = New Label
+                    lblItem = New Label
                     ' OnDataBinding finds this row again from the 1-based index in the ID, e.g.
                     ' "Label3" reads row 2. IDs and ItemInfoDt row order must therefore stay the
                     ' same between creation and binding.
-                    _textboxID.ID = "Label" & (i + 1)
-                    _textboxID.CssClass = GetAlign(ItemInfoDt.Rows(i).Item("CssName").ToString())
+                    lblItem.ID = "Label" & (i + 1)
+                    lblItem.CssClass = GetAlign(ItemInfoDt.Rows(i).Item("CssName").ToString())
 
-                    _textboxID.Font.Size = FontUnit.Parse(ItemInfoDt.Rows(i).Item("FontSize").ToString())
-                    _textboxID.Font.Name = ItemInfoDt.Rows(i).Item("FontName").ToString()
+                    lblItem.Font.Size = FontUnit.Parse(ItemInfoDt.Rows(i).Item("FontSize").ToString())
+                    lblItem.Font.Name = ItemInfoDt.Rows(i).Item("FontName").ToString()
                     ' Any value other than "0", including an empty one, gives bold text.
                     If ItemInfoDt.Rows(i).Item("FontWeight").ToString() <> "0" Then
-                        _textboxID.Font.Bold = True
+                        lblItem.Font.Bold = True
                     End If
 
                     ' Only the first label gets the line height. A RowHeight of 0 leaves the style
                     ' untouched.
                     If i = 0 And RowHeight > 0 Then
-                        _textboxID.Style.Add("line-height", RowHeight & "px")
+                        lblItem.Style.Add("line-height", RowHeight & "px")
                     End If
 
-                    AddHandler _textboxID.DataBinding, New EventHandler(AddressOf Me.OnDataBinding)
-                    container.Controls.Add(_textboxID)
+                    AddHandler lblItem.DataBinding, New EventHandler(AddressOf Me.OnDataBinding)
+                    container.Controls.Add(lblItem)
                     container.Controls.Add(New LiteralControl("<br/>"))
                 Next
 
@@ -116,7 +116,7 @@ Public Class CustomItemTemplate
         container = CType(ctrl.NamingContainer, GridViewRow)
 
         ' Stripping the prefix gives back the 1-based index set in InstantiateIn.
-        i = CInt(CType(sender, Label).ID.Replace("Label", ""))
+        i = CInt(ctrl.ID.Replace("Label", ""))
 
 
         ' グリッド上の行に正しいデータ値を設定します (encoded: the value is text, not markup)

@@ -172,7 +172,7 @@ Public Class JapaneseCulture
     '---------------------------------------------------------------------------------------
     Public Function ReplaceEra2019NameJpToAlpha(ByVal strWareki As String) As String
 
-        Dim blnRetCode As String
+        Dim strRetCode As String
 
         For i As Integer = 0 To EraInfo.Count - 1
             ' Only the first era in list order that occurs is replaced, but every occurrence of it
@@ -183,9 +183,9 @@ Public Class JapaneseCulture
             End If
         Next
 
-        blnRetCode = strWareki
+        strRetCode = strWareki
 
-        Return blnRetCode
+        Return strRetCode
 
     End Function
 
@@ -193,7 +193,7 @@ Public Class JapaneseCulture
     'v2019改元処理 - ToJpEra2019
     '---------------------------------------------------------------------------------------
     Private Function toJpEra2019Sub(ByVal pDate As DateTime, ByVal pFormat As String) As String
-        Dim blnRetCode As String = String.Empty
+        Dim strRetCode As String = String.Empty
         Dim jpFormat As String = String.Empty
         Dim strYearJP As String = String.Empty
 
@@ -201,34 +201,34 @@ Public Class JapaneseCulture
         ' An empty result means the format has no g or y token, or is one character long (a
         ' standard format), so the format is used unchanged.
         If jpFormat <> String.Empty Then
-            blnRetCode = pDate.ToString(jpFormat, myFormatJP)
-            blnRetCode = Replace(blnRetCode, markEraJP, Era2019Japanese)
+            strRetCode = pDate.ToString(jpFormat, myFormatJP)
+            strRetCode = Replace(strRetCode, markEraJP, Era2019Japanese)
             ' Era year = Western year - start year + 1, e.g. 2023 in an era starting 2019 gives 5,
             ' shown as 05 for yy. PadLeft never cuts a longer number.
             strYearJP = yearADtoJP(Year(pDate), Era2019FirstYear)
-            blnRetCode = Replace(blnRetCode, markYearJP2, strYearJP.PadLeft(2, "0"c))
-            blnRetCode = Replace(blnRetCode, markYearJP1, strYearJP)
+            strRetCode = Replace(strRetCode, markYearJP2, strYearJP.PadLeft(2, "0"c))
+            strRetCode = Replace(strRetCode, markYearJP1, strYearJP)
         Else
-            blnRetCode = pDate.ToString(pFormat, myFormatJP)
+            strRetCode = pDate.ToString(pFormat, myFormatJP)
         End If
 
-        Return blnRetCode
+        Return strRetCode
     End Function
 
     '---------------------------------------------------------------------------------------
     'v2019改元対応 - yearADtoJP
     '---------------------------------------------------------------------------------------
     Private Function yearADtoJP(ByVal pYearAD As Integer, ByVal pFirstYear As Integer) As String
-        Dim blnRetCode As String = String.Empty
-        blnRetCode = CStr(pYearAD - pFirstYear + 1)
-        Return blnRetCode
+        Dim strRetCode As String = String.Empty
+        strRetCode = CStr(pYearAD - pFirstYear + 1)
+        Return strRetCode
     End Function
 
     '---------------------------------------------------------------------------------------
     'v2019改元対応 - formatJpToMark
     '---------------------------------------------------------------------------------------
     Private Function formatJpToMark(ByVal pFormat As String) As String
-        Dim blnRetCode As String = String.Empty
+        Dim strRetCode As String = String.Empty
         ' Escaped \g and \y are hidden before the token swap so they stay literal, and are
         ' restored afterwards.
         Dim checkG As Boolean = (pFormat.IndexOf("\g") >= 0)
@@ -240,38 +240,37 @@ Public Class JapaneseCulture
             If pFormat.IndexOf("g"c) >= 0 OrElse pFormat.IndexOf("y"c) >= 0 Then
                 ' Any run of g becomes the era name, two or more y become the padded year, and a
                 ' single y becomes the unpadded year. So yyyy also yields a two-digit era year.
-                blnRetCode = Regex.Replace(pFormat, "g+", markEraJP)
-                blnRetCode = Regex.Replace(blnRetCode, "y{2,}", markYearJP2)
-                blnRetCode = blnRetCode.Replace("y", markYearJP1)
-                If checkG Then blnRetCode = blnRetCode.Replace("エスケープｇ", "\g")
-                If checkY Then blnRetCode = blnRetCode.Replace("エスケープｙ", "\y")
+                strRetCode = Regex.Replace(pFormat, "g+", markEraJP)
+                strRetCode = Regex.Replace(strRetCode, "y{2,}", markYearJP2)
+                strRetCode = strRetCode.Replace("y", markYearJP1)
+                If checkG Then strRetCode = strRetCode.Replace("エスケープｇ", "\g")
+                If checkY Then strRetCode = strRetCode.Replace("エスケープｙ", "\y")
             End If
         End If
 
-        Return blnRetCode
+        Return strRetCode
     End Function
 
     '---------------------------------------------------------------------------------------
     'v2019改元対応 - dateNewEraToAd  和暦から西暦へ
     '---------------------------------------------------------------------------------------
     Private Function dateNewEraToAd(ByVal pDateStr As String) As String
-        Dim wOk As Boolean = False
-        Dim blnRetCode As String = String.Empty
+        Dim strRetCode As String = String.Empty
         ' The first era in list order whose marker occurs in the string wins.
         For i As Integer = 0 To EraInfo.Count - 1
-            blnRetCode = dateJPtoAD(pDateStr, Me.EraInfo.Item(i))
-            If blnRetCode.Length <> 0 Then
+            strRetCode = dateJPtoAD(pDateStr, Me.EraInfo.Item(i))
+            If strRetCode.Length <> 0 Then
                 Exit For
             End If
         Next i
-        Return blnRetCode.Trim
+        Return strRetCode.Trim
     End Function
 
     '---------------------------------------------------------------------------------------
     'v2019改元対応 - dateJPtoAD 和暦から西暦へ
     '---------------------------------------------------------------------------------------
     Private Function dateJPtoAD(ByVal pDateStr As String, ByVal pEraInfo As stEraInfo) As String
-        Dim blnRetCode As String = String.Empty
+        Dim strRetCode As String = String.Empty
         Dim wErajp As String
         Dim wStart As Integer
         Dim wNumber As String
@@ -329,28 +328,28 @@ Public Class JapaneseCulture
             If wY.Length <> 0 Then
                 ' E.g. "R5/04/01" with Alphabetical "R" and start year 2019 gives " 2023 /04/01",
                 ' which dateNewEraToAd trims.
-                blnRetCode = wNumber & " " & wY & " " & wBiko
+                strRetCode = wNumber & " " & wY & " " & wBiko
             Else
                 ' A single space marks an era found without a numeric year. It is non-empty, so
                 ' the search stops, and it becomes empty after the Trim.
-                blnRetCode = " "
+                strRetCode = " "
             End If
         End If
 
-        Return blnRetCode
+        Return strRetCode
     End Function
 
     '---------------------------------------------------------------------------------------
     'v2019改元対応 - yearJPtoAD
     '---------------------------------------------------------------------------------------
     Private Function YearJPtoAD(ByVal pYearJP As String, ByVal pFirstYear As Integer) As String
-        Dim blnRetCode As String = ""
+        Dim strRetCode As String = ""
 
         If IsNumeric(pYearJP) Then
             ' This is yearADtoJP reversed: start year + era year - 1.
-            blnRetCode = CStr(pFirstYear + CInt(pYearJP) - 1)
+            strRetCode = CStr(pFirstYear + CInt(pYearJP) - 1)
         End If
 
-        Return blnRetCode
+        Return strRetCode
     End Function
 End Class

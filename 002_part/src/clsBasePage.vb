@@ -1041,22 +1041,22 @@ Public Class clsBasePage
         ' is empty, the end time stays MinValue and no update is made.
         strSQL = "SELECT GetDate() AS [終了日時] FROM E_SENLOG;"
         Error_Message = Nothing
-        Dim adpSelect As DataTable = GetTable(strSQL, sqlConnection, Error_Message)
-        If adpSelect Is Nothing Then
+        Dim tblResult As DataTable = GetTable(strSQL, sqlConnection, Error_Message)
+        If tblResult Is Nothing Then
             Exit Sub
         End If
 
         dtmEndTime = DateTime.MinValue
-        If adpSelect.Rows.Count > 0 Then
+        If tblResult.Rows.Count > 0 Then
             Try
-                dtmEndTime = adpSelect.Rows(0)("終了日時")
+                dtmEndTime = tblResult.Rows(0)("終了日時")
             Catch ex As Exception
                 dtmEndTime = DateTime.MinValue
             End Try
         End If
 
-        adpSelect.Dispose()
-        adpSelect = Nothing
+        tblResult.Dispose()
+        tblResult = Nothing
         If dtmEndTime = DateTime.MinValue Then
             '*　取得失敗(種別特定不可能)の場合は以降の処理は行わない
             Exit Sub

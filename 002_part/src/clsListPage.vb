@@ -115,10 +115,9 @@ Public Class clsListPage
     Public mList As GridView = Nothing
 
     ''' <summary>
-    ''' Header row count from the layout; both fields carry the same value.
+    ''' Header row count from the layout.
     ''' </summary>
     Public ColumnHeaderRowsCount As Int32 = 1
-    Public ColumnHeaderRowCount As Int32 = 1
 
     Public mListBase As Panel = Nothing
     Public mPagerBase As Panel = Nothing
@@ -165,14 +164,14 @@ Public Class clsListPage
         Dim intPageLevel As Integer = Integer.MinValue
         Dim strPageName As String = CType(sender, System.Web.UI.Page).GetType.Name
         If strPageName.Equals("inspection_aspx") Then
-            intPageState = 0
-            intPageLevel = 1
+            intPageState = STATE_INSPECTION
+            intPageLevel = LEVEL_INSPECTION
         ElseIf strPageName.Equals("personal_aspx") Then
-            intPageState = 1
-            intPageLevel = 2
+            intPageState = STATE_PERSONAL
+            intPageLevel = LEVEL_PERSONAL
         ElseIf strPageName.Equals("sampling_aspx") Then
-            intPageState = 2
-            intPageLevel = 4
+            intPageState = STATE_SAMPLING
+            intPageLevel = LEVEL_SAMPLING
         ElseIf strPageName.Equals("layout_aspx") Then
             Exit Sub
         End If
@@ -351,7 +350,7 @@ Public Class clsListPage
     ''' selection, only rows without a ward match. With both, a row must be in both lists.
     ''' </summary>
     Public Function GetAreaSqlWhere() As String
-        If mInspectWay = 2 Then
+        If mInspectWay = CODE_WAY_PERSONAL Then
             Return " WHERE d.[d_tou] IS NOT NULL"
         End If
         If mInspectAreaWard Is Nothing And mInspectAreaTown Is Nothing Then
@@ -535,7 +534,7 @@ Public Class clsListPage
 
         ' The header row count is restored first because the rebuilt cell tables are sized from
         ' it.
-        If Not IsNothing(Session.Contents(NAME_LIST_HEADERS_ROWS_COUNT)) Then ColumnHeaderRowsCount = DirectCast(Session.Contents(NAME_LIST_HEADERS_ROWS_COUNT), Integer) : ColumnHeaderRowCount = ColumnHeaderRowsCount
+        If Not IsNothing(Session.Contents(NAME_LIST_HEADERS_ROWS_COUNT)) Then ColumnHeaderRowsCount = DirectCast(Session.Contents(NAME_LIST_HEADERS_ROWS_COUNT), Integer)
         ' No saved page index means this session holds no list.
         If IsNothing(Session.Contents(NAME_LIST_DATA_INDEX)) Then Exit Sub
 
@@ -606,7 +605,7 @@ Public Class clsListPage
             If IsDBNull(sqlTable.Rows(i)("Value")) = False Then
                 If TryIntegerParse(sqlTable.Rows(i)("Code").ToString, dtfGG, j) Then
                     Select Case j
-                        Case 43 : pFileDir = sqlTable.Rows(i)("Value").ToString
+                        Case CODE_SETTING_公開ファイル出力先 : pFileDir = sqlTable.Rows(i)("Value").ToString
                     End Select
                 End If
             End If
@@ -641,10 +640,10 @@ Public Class clsListPage
     Public Function GetListStateDataSql() As String
 
         Dim strSql As String
-        strSql = GetListStateSql(0) & "AS[条件該当" & FLAG_SHOW_INDEX_DV該当.ToString & "]"
-        strSql &= "," & GetListStateSql(1) & "AS[条件該当" & FLAG_SHOW_INDEX_十一条該当.ToString & "]"
-        strSql &= "," & GetListStateSql(2) & "AS[条件該当" & FLAG_SHOW_INDEX_抹消者該当.ToString & "]"
-        strSql &= "," & GetListStateSql(3) & "AS[条件該当" & FLAG_SHOW_INDEX_転出者該当.ToString & "]"
+        strSql = GetListStateSql(FLAG_SHOW_INDEX_DV該当) & "AS[条件該当" & FLAG_SHOW_INDEX_DV該当.ToString & "]"
+        strSql &= "," & GetListStateSql(FLAG_SHOW_INDEX_十一条該当) & "AS[条件該当" & FLAG_SHOW_INDEX_十一条該当.ToString & "]"
+        strSql &= "," & GetListStateSql(FLAG_SHOW_INDEX_抹消者該当) & "AS[条件該当" & FLAG_SHOW_INDEX_抹消者該当.ToString & "]"
+        strSql &= "," & GetListStateSql(FLAG_SHOW_INDEX_転出者該当) & "AS[条件該当" & FLAG_SHOW_INDEX_転出者該当.ToString & "]"
 
         Return strSql
 
@@ -867,41 +866,41 @@ Public Class clsListPage
 
         ' Find returns a position in the view sorted by Code, so the row is read through the view:
         ' the query orders the codes as text, where '11' comes before '2'.
-        pFind = sqlDataView.Find(1S)
-        If pFind >= 0 Then TryIntegerParse(sqlDataView(pFind)("Value").ToString, dtfGG, intFlagShow(0))
+        pFind = sqlDataView.Find(CODE_SETTING_DVの表示)
+        If pFind >= 0 Then TryIntegerParse(sqlDataView(pFind)("Value").ToString, dtfGG, intFlagShow(FLAG_SHOW_INDEX_DV該当))
 
-        pFind = sqlDataView.Find(2S)
-        If pFind >= 0 Then TryIntegerParse(sqlDataView(pFind)("Value").ToString, dtfGG, intFlagShow(1))
+        pFind = sqlDataView.Find(CODE_SETTING_十一条の表示)
+        If pFind >= 0 Then TryIntegerParse(sqlDataView(pFind)("Value").ToString, dtfGG, intFlagShow(FLAG_SHOW_INDEX_十一条該当))
 
-        pFind = sqlDataView.Find(3S)
-        If pFind >= 0 Then TryIntegerParse(sqlDataView(pFind)("Value").ToString, dtfGG, intFlagShow(2))
+        pFind = sqlDataView.Find(CODE_SETTING_抹消者の表示)
+        If pFind >= 0 Then TryIntegerParse(sqlDataView(pFind)("Value").ToString, dtfGG, intFlagShow(FLAG_SHOW_INDEX_抹消者該当))
 
-        pFind = sqlDataView.Find(4S)
-        If pFind >= 0 Then TryIntegerParse(sqlDataView(pFind)("Value").ToString, dtfGG, intFlagShow(3))
+        pFind = sqlDataView.Find(CODE_SETTING_転出者の表示)
+        If pFind >= 0 Then TryIntegerParse(sqlDataView(pFind)("Value").ToString, dtfGG, intFlagShow(FLAG_SHOW_INDEX_転出者該当))
 
         If bolOnlyFlagShow = False Then
             pMaxPage = Integer.MinValue
-            pFind = sqlDataView.Find(11S)
+            pFind = sqlDataView.Find(CODE_SETTING_閲覧最大頁数)
             If pFind >= 0 Then TryIntegerParse(sqlDataView(pFind)("Value").ToString, dtfGG, pMaxPage)
 
             pDirListLog = Nothing
-            pFind = sqlDataView.Find(41S)
+            pFind = sqlDataView.Find(CODE_SETTING_ログファイル出力先)
             If pFind >= 0 AndAlso IsDBNull(sqlDataView(pFind)("Value")) = False Then pDirListLog = sqlDataView(pFind)("Value").ToString
 
             pDateStyle = FLAG_DATE_ONECHAR_DOT
-            pFind = sqlDataView.Find(71S)
+            pFind = sqlDataView.Find(CODE_SETTING_日付書式)
             If pFind >= 0 AndAlso IsDBNull(sqlDataView(pFind)("Value")) = False Then TryIntegerParse(sqlDataView(pFind)("Value").ToString, dtfGG, pDateStyle)
 
             pUseBookNumber = 1
-            pFind = sqlDataView.Find(81S)
+            pFind = sqlDataView.Find(CODE_SETTING_検索使用簿冊番号)
             If pFind >= 0 AndAlso IsDBNull(sqlDataView(pFind)("Value")) = False Then TryIntegerParse(sqlDataView(pFind)("Value").ToString, dtfGG, pUseBookNumber)
 
             pUseTownCode = 1
-            pFind = sqlDataView.Find(82S)
+            pFind = sqlDataView.Find(CODE_SETTING_検索使用町丁目)
             If pFind >= 0 AndAlso IsDBNull(sqlDataView(pFind)("Value")) = False Then TryIntegerParse(sqlDataView(pFind)("Value").ToString, dtfGG, pUseTownCode)
 
             pUseAddCodeEda = 1
-            pFind = sqlDataView.Find(83S)
+            pFind = sqlDataView.Find(CODE_SETTING_検索使用枝番)
             If pFind >= 0 AndAlso IsDBNull(sqlDataView(pFind)("Value")) = False Then TryIntegerParse(sqlDataView(pFind)("Value").ToString, dtfGG, pUseAddCodeEda)
 
         End If
@@ -930,12 +929,12 @@ Public Class clsListPage
         Dim strMatch As String = String.Empty
         Dim strJoin As String = String.Empty
         Select Case intIndex
-            Case 0
+            Case TABLE_AREA_町丁目
                 intPlace = mPlaceCodeTown
                 strSelect = "[d_maticd]"
                 strMatch = "[d_tou]"
                 strJoin = "vSENCOM_町丁目"
-            Case 1
+            Case TABLE_AREA_投票区
                 intPlace = mPlaceCodeWard
                 strSelect = "[d_tou]"
                 strMatch = "[d_maticd]"
@@ -993,11 +992,11 @@ Public Class clsListPage
     Public Function GetTableTranslate(ByRef sqlConnection As SqlConnection, ByVal intIndex As Integer, ByRef pErrMsg As String) As DataTable
         Dim strSql As String = "SELECT [c_key]AS[Value],[c_data]AS[Text]"
         Select Case intIndex
-            Case 0
+            Case TABLE_TRANS_性別
                 strSql &= " FROM vSENCOM_性別"
-            Case 1
+            Case TABLE_TRANS_続柄
                 strSql &= " FROM vSENCOM_続柄"
-            Case 2
+            Case TABLE_TRANS_属性
                 strSql &= " FROM vSENCOM_選挙人属性"
         End Select
         strSql &= " ORDER BY [c_key] ASC;"
@@ -1025,27 +1024,27 @@ Public Class clsListPage
         Dim strNumAreaBook As String = String.Empty
         Dim strNumAreaPage As String = String.Empty
         Dim strNumAreaLine As String = String.Empty
-        Dim strHistroryArea As ArrayList = Nothing
-        Dim strHistroryNumber As String = Nothing
+        Dim alHistoryArea As ArrayList = Nothing
+        Dim strHistoryNumber As String = Nothing
         Dim wLayout As DataTable = Nothing
         Dim intHeadersRowsCount As Int32 = 0
 
         Try
             Select Case shtPageState
-                Case 0, 2
+                Case STATE_INSPECTION, STATE_SAMPLING
                     strLastTownFind = DirectCast(Session.Contents(NAME_LAST_TOWN_FIND), String)
                     strLastWardFind = DirectCast(Session.Contents(NAME_LAST_WARD_FIND), String)
             End Select
             Select Case shtPageState
-                Case 0
+                Case STATE_INSPECTION
                     intLastEntry = DirectCast(Session.Contents(NAME_DATAPAGE_COUNT), Integer)
                     strLastBookFind = DirectCast(Session.Contents(NAME_LAST_BOOK_FIND), String)
                     strLastPageFind = DirectCast(Session.Contents(NAME_LAST_PAGE_FIND), String)
                     strNumAreaBook = DirectCast(Session.Contents(NAME_NUM_AREA_BOOK), String)
                     strNumAreaPage = DirectCast(Session.Contents(NAME_NUM_AREA_PAGE), String)
-                Case 1
-                    strHistroryArea = DirectCast(Session.Contents(NAME_HISTORY_AREA), ArrayList)
-                    strHistroryNumber = DirectCast(Session.Contents(NAME_HISTORY_NUMBER), String)
+                Case STATE_PERSONAL
+                    alHistoryArea = DirectCast(Session.Contents(NAME_HISTORY_AREA), ArrayList)
+                    strHistoryNumber = DirectCast(Session.Contents(NAME_HISTORY_NUMBER), String)
                     strLastBookFind = DirectCast(Session.Contents(NAME_LAST_BOOK_FIND), String)
                     strLastPageFind = DirectCast(Session.Contents(NAME_LAST_PAGE_FIND), String)
                     strLastLineFind = DirectCast(Session.Contents(NAME_LAST_LINE_FIND), String)
@@ -1057,8 +1056,8 @@ Public Class clsListPage
             If Not IsNothing(Session.Contents(NAME_LIST_HEADERS_ROWS_COUNT)) Then intHeadersRowsCount = DirectCast(Session.Contents(NAME_LIST_HEADERS_ROWS_COUNT), Integer)
         Catch ex As Exception
             intLastEntry = Integer.MinValue
-            strHistroryArea = Nothing
-            strHistroryNumber = Nothing
+            alHistoryArea = Nothing
+            strHistoryNumber = Nothing
         End Try
 
         Session.Clear()
@@ -1067,20 +1066,20 @@ Public Class clsListPage
         LoginSaveSession()
 
         Select Case shtPageState
-            Case 0, 2
+            Case STATE_INSPECTION, STATE_SAMPLING
                 Session.Add(NAME_LAST_TOWN_FIND, strLastTownFind)
                 Session.Add(NAME_LAST_WARD_FIND, strLastWardFind)
         End Select
         Select Case shtPageState
-            Case 0
+            Case STATE_INSPECTION
                 Session.Add(NAME_DATAPAGE_COUNT, intLastEntry)
                 Session.Add(NAME_LAST_BOOK_FIND, strLastBookFind)
                 Session.Add(NAME_LAST_PAGE_FIND, strLastPageFind)
                 Session.Add(NAME_NUM_AREA_BOOK, strNumAreaBook)
                 Session.Add(NAME_NUM_AREA_PAGE, strNumAreaPage)
-            Case 1
-                Session.Add(NAME_HISTORY_AREA, strHistroryArea)
-                Session.Add(NAME_HISTORY_NUMBER, strHistroryNumber)
+            Case STATE_PERSONAL
+                Session.Add(NAME_HISTORY_AREA, alHistoryArea)
+                Session.Add(NAME_HISTORY_NUMBER, strHistoryNumber)
                 Session.Add(NAME_LAST_BOOK_FIND, strLastBookFind)
                 Session.Add(NAME_LAST_PAGE_FIND, strLastPageFind)
                 Session.Add(NAME_LAST_LINE_FIND, strLastLineFind)
@@ -1143,18 +1142,18 @@ Public Class clsListPage
     Protected Function SetInputNumberAreaMessage(ByVal bolIsChange As Boolean, ByVal intKind As Integer, ByVal strTown As String, ByVal strWard As String, ByVal strBook As String, ByVal strPage As String) As String
         Dim strSessionArea As String = String.Empty
         Select Case intKind
-            Case 1 : strSessionArea = NAME_NUM_AREA_BOOK
-            Case 2 : strSessionArea = NAME_NUM_AREA_PAGE
-            Case 3 : strSessionArea = NAME_NUM_AREA_LINE
+            Case enmTargetNumberKind.簿冊 : strSessionArea = NAME_NUM_AREA_BOOK
+            Case enmTargetNumberKind.頁 : strSessionArea = NAME_NUM_AREA_PAGE
+            Case enmTargetNumberKind.行 : strSessionArea = NAME_NUM_AREA_LINE
         End Select
         Dim strMsg As String = String.Empty
         If String.IsNullOrEmpty(strWard) Then
             strMsg = "投票区に0以上の値を<br />入力してください。"
         End If
-        If String.IsNullOrEmpty(strMsg) And mTxtBook.Visible And String.IsNullOrEmpty(strBook) And (mTxtBook.ReadOnly = False) And intKind >= 2 Then
+        If String.IsNullOrEmpty(strMsg) And mTxtBook.Visible And String.IsNullOrEmpty(strBook) And (mTxtBook.ReadOnly = False) And intKind >= enmTargetNumberKind.頁 Then
             strMsg = "簿冊に0以上の値を<br />入力してください。"
         End If
-        If String.IsNullOrEmpty(strMsg) And String.IsNullOrEmpty(strPage) And intKind >= 3 Then
+        If String.IsNullOrEmpty(strMsg) And String.IsNullOrEmpty(strPage) And intKind >= enmTargetNumberKind.行 Then
             strMsg = "頁に0以上の値を<br />入力してください。"
         End If
         If strMsg.Length > 0 Then
@@ -1179,11 +1178,11 @@ Public Class clsListPage
             ' 番号範囲指定
             Dim strSelect As String = String.Empty
             Select Case intKind
-                Case 1
+                Case enmTargetNumberKind.簿冊
                     strSelect = "CAST(d.[d_bo] AS Integer)"
-                Case 2
+                Case enmTargetNumberKind.頁
                     strSelect = "CAST(d.[d_pj] AS Integer)"
-                Case 3
+                Case enmTargetNumberKind.行
                     strSelect = "CAST(d.[d_gyo] AS Integer)"
             End Select
             Dim strSql As String = "SELECT " & strSelect & "AS[Value] FROM E_SENDAI d "
@@ -1223,9 +1222,9 @@ Public Class clsListPage
             Next
             If strRange.Length > 0 Then
                 Select Case intKind
-                    Case 1 : mLblInputNumberArea.Text = strRange & "簿冊まで"
-                    Case 2 : mLblInputNumberArea.Text = strRange & "頁まで"
-                    Case 3 : mLblInputNumberArea.Text = strRange & "行まで"
+                    Case enmTargetNumberKind.簿冊 : mLblInputNumberArea.Text = strRange & "簿冊まで"
+                    Case enmTargetNumberKind.頁 : mLblInputNumberArea.Text = strRange & "頁まで"
+                    Case enmTargetNumberKind.行 : mLblInputNumberArea.Text = strRange & "行まで"
                 End Select
             Else
                 ' With no numbers, only an empty entry is accepted.
@@ -1276,18 +1275,17 @@ Public Class clsListPage
         Dim drwMaxRow() As DataRow = wListLayout.Select("l_row = MAX(l_row) ")
         Dim wListHeadersRowsCount As Int32 = CInt(drwMaxRow(0)("l_row"))
         ColumnHeaderRowsCount = wListHeadersRowsCount
-        ColumnHeaderRowCount = ColumnHeaderRowsCount
 
         Dim bolFlagShow As Boolean = False
 
         ' リスト選択項目見出し
-        If State <> 0 Then 'その他の場合、台帳、投票区、簿冊、頁、行
+        If State <> STATE_INSPECTION Then 'その他の場合、台帳、投票区、簿冊、頁、行
             Dim intUseBookNumber As Integer = 1
             GetFlagShowAndUseKey(pConnection, strErr, intUseBookNumber, Integer.MinValue, Integer.MinValue)
             bolFlagShow = (intUseBookNumber = 1)
         End If
 
-        If State <> 0 Then
+        If State <> STATE_INSPECTION Then
             Dim drwSorted = From p As DataRow In wListLayout _
                             Where (p("l_itemna").ToString = "行番号") _
                             Order By p("l_col") _
@@ -1396,14 +1394,14 @@ Public Class clsListPage
         ' The page size is the largest multiple of the header rows not above the limit, and never
         ' less than one record. A limit of 20 with 3 header rows gives 18 grid rows, which is 6
         ' records.
-        If intLimitRowCount > ColumnHeaderRowCount Then
-            mList.PageSize = (intLimitRowCount \ ColumnHeaderRowCount) * ColumnHeaderRowCount
+        If intLimitRowCount > ColumnHeaderRowsCount Then
+            mList.PageSize = (intLimitRowCount \ ColumnHeaderRowsCount) * ColumnHeaderRowsCount
         Else
-            mList.PageSize = ColumnHeaderRowCount
+            mList.PageSize = ColumnHeaderRowsCount
         End If
 
         If mPagerBase IsNot Nothing Then
-            Dim intPageRows As Integer = mList.PageSize \ ColumnHeaderRowCount
+            Dim intPageRows As Integer = mList.PageSize \ ColumnHeaderRowsCount
             ' The "@" in the button texts becomes the number of records per page, 6 in that
             ' example.
             mPagerPrev.Text = BUTTON_TEXT_PREV.Replace("@", intPageRows.ToString)
@@ -1539,7 +1537,7 @@ Public Class clsListPage
         Dim bolResult As Boolean = True
 
         Dim strResultMsg As String = String.Empty
-        Dim intEntryCount As Integer = 0
+        Dim intMaxPage As Integer = 0
         Dim intFlagShow() As Integer = Nothing
         Dim intUsedCode() As Integer = Nothing
         Dim strMarkText() As String = Nothing
@@ -1562,9 +1560,9 @@ Public Class clsListPage
         End If
 
         If bolResult Then
-            ' Setting code 11 is received into intEntryCount and used below as the page limit.
+            ' Setting code 11 is received into intMaxPage and used below as the page limit.
             ' mDirListLog and mDateStyle are filled by the same call.
-            intFlagShow = GetSettingDetailed(sqlConnection, False, strResultMsg, intEntryCount, Me.mDirListLog, Me.mDateStyle)
+            intFlagShow = GetSettingDetailed(sqlConnection, False, strResultMsg, intMaxPage, Me.mDirListLog, Me.mDateStyle)
             bolResult = intFlagShow IsNot Nothing
         End If
         If bolResult Then
@@ -1573,18 +1571,18 @@ Public Class clsListPage
                 strMarkText(iLoop) = String.Empty
                 ' The "* " mark for conditions 0 and 1 is decided from the stored setting before
                 ' bolAllShow forces every condition to DISPLAY, so marked rows stay marked.
-                If mInspectWay = 2 Then
+                If mInspectWay = CODE_WAY_PERSONAL Then
                     Select Case iLoop
-                        Case 0, 1
+                        Case FLAG_SHOW_INDEX_DV該当, FLAG_SHOW_INDEX_十一条該当
                             If intFlagShow(iLoop) = FLAG_VIEW_DISPLAY Then strMarkText(iLoop) = "* "
                     End Select
                 End If
-                If bolAllShow And mInspectWay = 2 Then
+                If bolAllShow And mInspectWay = CODE_WAY_PERSONAL Then
                     intFlagShow(iLoop) = FLAG_VIEW_DISPLAY
                 End If
                 ' Blank placeholder rows exist only for mInspectWay 1; in the other modes EMPTY
                 ' means hidden.
-                If mInspectWay <> 1 Then
+                If mInspectWay <> CODE_WAY_INSPECTION Then
                     If intFlagShow(iLoop) = FLAG_VIEW_EMPTY Then intFlagShow(iLoop) = FLAG_VIEW_NONE
                 End If
             Next
@@ -1592,7 +1590,7 @@ Public Class clsListPage
 
         ' An intPageCount at or above the configured page limit is refused. A limit of 0 or below
         ' means no limit.
-        If bolResult And mInspectWay = 1 And intEntryCount > 0 And intPageCount >= intEntryCount Then
+        If bolResult And mInspectWay = CODE_WAY_INSPECTION And intMaxPage > 0 And intPageCount >= intMaxPage Then
             pInfoMsg = "閲覧可能頁数を超えています。"
             bolResult = False
         End If
@@ -1600,7 +1598,7 @@ Public Class clsListPage
         If bolResult Then
             ' All ledgers are read only for mInspectWay 2 with bolAllEntry; otherwise only the
             ' current ledger is read.
-            If mInspectWay = 2 And bolAllEntry Then
+            If mInspectWay = CODE_WAY_PERSONAL And bolAllEntry Then
                 Dim wTable As DataTable = GetTableEntries(sqlConnection, strResultMsg)
                 bolResult = (wTable IsNot Nothing)
                 If bolResult Then
@@ -1641,7 +1639,7 @@ Public Class clsListPage
                 Dim datChanges As DataTable = Nothing
                 Dim datTown As DataTable = Nothing                              '町丁目コード
                 Dim datTrans(TABLE_TRANS_属性) As DataTable
-                Dim tblTown As DataView = Nothing                               '町丁目コード
+                Dim dvwTown As DataView = Nothing                               '町丁目コード
                 Dim dtvTran(TABLE_TRANS_属性) As DataView                       '性別、続柄、属性
                 Dim iTran As Integer
 
@@ -1663,8 +1661,8 @@ Public Class clsListPage
                     datTown = GetTableArea(sqlConnection, TABLE_AREA_町丁目, strResultMsg)
                     bolResult = (datTown IsNot Nothing)
                     If bolResult Then
-                        tblTown = New DataView(datTown)
-                        tblTown.Sort = "Value"
+                        dvwTown = New DataView(datTown)
+                        dvwTown.Sort = "Value"
                     End If
                 End If
                 If bolResult Then
@@ -1691,13 +1689,13 @@ Public Class clsListPage
                         strListWhere &= strSQLWhere
                     End If
                 End If
-                If bolResult And mInspectWay = 1 Then
+                If bolResult And mInspectWay = CODE_WAY_INSPECTION Then
                     Dim strWhereAdd As String = GetListStateWhereSql(intFlagShow)
                     If strWhereAdd.Length > 0 Then strListWhere &= " AND " & strWhereAdd
                 End If
                 ' Narrows the list to the lowest ward, book and page that still has rows after the
                 ' filters.
-                If bolResult And mInspectWay = 1 Then    '選挙人カルテ（最初)の場所
+                If bolResult And mInspectWay = CODE_WAY_INSPECTION Then    '選挙人カルテ（最初)の場所
                     Dim strWhere As String = GetListStateWhereSql(intFlagShow)
                     Dim strSql As String = "SELECT"
                     strSql &= " Min(CAST(d.[d_tou] AS Integer)) AS [投票区]"
@@ -1740,7 +1738,7 @@ Public Class clsListPage
                 ' Checked only before anything is saved. When sampling with a set maximum, that
                 ' maximum is checked instead of the row count.
                 If bolResult And mListDataCount = 0 Then
-                    If mInspectWay = 3 Then
+                    If mInspectWay = CODE_WAY_SAMPLING Then
                         If intSampling(0) <> Integer.MaxValue Then
                             intDataLimitCount = intSampling(0)
                         End If
@@ -1770,7 +1768,7 @@ Public Class clsListPage
                 End If
 
                 If bolResult Then   'リスト表示 
-                    pInfoMsg = ShowList_SetList(datData, datChanges, datTown, tblTown, datTrans, dtvTran, _
+                    pInfoMsg = ShowList_SetList(datData, datChanges, datTown, dvwTown, datTrans, dtvTran, _
                                                 intFlagShow, strMarkText, intSampling, intPageDataCount)
                     bolResult = (pInfoMsg.Length = 0)
                 End If
@@ -1793,7 +1791,7 @@ Public Class clsListPage
                 Next
 
                 If datTown IsNot Nothing Then
-                    tblTown.Dispose() : tblTown = Nothing
+                    dvwTown.Dispose() : dvwTown = Nothing
                     datTown.Clear() : datTown.Dispose() : datTown = Nothing
                 End If
                 If datChanges IsNot Nothing Then datChanges.Clear() : datChanges.Dispose() : datChanges = Nothing
@@ -1894,7 +1892,7 @@ Public Class clsListPage
 
         ' Sampling only: fewer rows than the step cannot be sampled. A start beyond the row count
         ' wraps around.
-        If (mInspectWay = 3) Then
+        If (mInspectWay = CODE_WAY_SAMPLING) Then
             If dtlData.Rows.Count < intCount(2) Then
                 Return "抽出間隔が大きすぎます。"
             ElseIf dtlData.Rows.Count < intCount(1) Then
@@ -1909,7 +1907,7 @@ Public Class clsListPage
         FormatGG = GetFormatGG()
 
         '抽出開始位置、抽出間隔、抽出終了位置（最大件数）をセット
-        If mInspectWay <> 3 Then
+        If mInspectWay <> CODE_WAY_SAMPLING Then
             ' Outside sampling there is no maximum, the start is row 0 and the step is 1, so every
             ' row is visited in order. For sampling the start arrives 1-based and becomes 0-based
             ' here.
@@ -2002,7 +2000,7 @@ Public Class clsListPage
             Dim resetCount As Integer = 0
             ' Skips forward past rows already taken or not displayable, wrapping to row 0.
             ' resetCount stops the search after two wraps when no such row is left.
-            Do While (bolViewSave(iTableIndex) = True Or (Not intViewFlag(iTableIndex) = 1)) _
+            Do While (bolViewSave(iTableIndex) = True Or (Not intViewFlag(iTableIndex) = FLAG_VIEW_DISPLAY)) _
                     And resetCount < 2 And bolResult
                 '表示「位置」取得
                 iTableIndex = iTableIndex + 1
@@ -2086,14 +2084,14 @@ Public Class clsListPage
                 dtrRow("町丁目") = dtlTown.Rows(iLoop).Item("Text")
             End If
 
-            iLoop = dvwTrans(0).Find(dtrRow("性別コード"))
-            If iLoop >= 0 Then dtrRow("性別") = dtlTrans(0).Rows(iLoop).Item("Text")
+            iLoop = dvwTrans(TABLE_TRANS_性別).Find(dtrRow("性別コード"))
+            If iLoop >= 0 Then dtrRow("性別") = dtlTrans(TABLE_TRANS_性別).Rows(iLoop).Item("Text")
 
-            iLoop = dvwTrans(1).Find(dtrRow("続柄コード"))
-            If iLoop >= 0 Then dtrRow("続柄") = dtlTrans(1).Rows(iLoop).Item("Text")
+            iLoop = dvwTrans(TABLE_TRANS_続柄).Find(dtrRow("続柄コード"))
+            If iLoop >= 0 Then dtrRow("続柄") = dtlTrans(TABLE_TRANS_続柄).Rows(iLoop).Item("Text")
 
-            iLoop = dvwTrans(2).Find(dtrRow("属性コード"))
-            If iLoop >= 0 Then dtrRow("属性") = dtlTrans(2).Rows(iLoop).Item("Text")
+            iLoop = dvwTrans(TABLE_TRANS_属性).Find(dtrRow("属性コード"))
+            If iLoop >= 0 Then dtrRow("属性") = dtlTrans(TABLE_TRANS_属性).Rows(iLoop).Item("Text")
         Catch ex As Exception
 
         End Try
@@ -2299,7 +2297,7 @@ Public Class clsListPage
 
         If bolResult Then
             ' リストレイアウト設定の読み込み
-            pInfoMsg = SetListLayout(pConnection, 0)
+            pInfoMsg = SetListLayout(pConnection, STATE_INSPECTION)
             bolResult = (pInfoMsg.Length = 0)
         End If
         If bolResult Then
@@ -2440,7 +2438,7 @@ Public Class clsListPage
             Dim strHeaders(3) As String
             Dim strHeaderName As String
             For ii As Integer = 0 To strHeaders.Length - 1
-                Dim shtHeaders As Integer
+                Dim intHeader As Integer
                 Select Case ii
                     Case 0 : strHeaderName = "投票区"
                     Case 1 : strHeaderName = "簿冊番号"
@@ -2448,8 +2446,8 @@ Public Class clsListPage
                     Case Else : strHeaderName = "行番号"
                 End Select
                 Dim strHeaderText As String = rowDat(strHeaderName).ToString
-                If TryIntegerParse(strHeaderText, FormatGG, shtHeaders) Then
-                    strHeaders(ii) = shtHeaders.ToString
+                If TryIntegerParse(strHeaderText, FormatGG, intHeader) Then
+                    strHeaders(ii) = intHeader.ToString
                 Else
                     strHeaders(ii) = String.Empty
                 End If
