@@ -123,14 +123,11 @@ Partial Public Class inspection
             Dim success As Boolean = True
 
             Dim showAndUseKeys() As Integer
-            Dim defaultShow As Integer = 1
-            Dim defaultUseKey As Integer = 1
-            message = String.Empty
+            Dim useTownCode As Integer = 1
+            Dim useBookNumber As Integer = 1
             Dim dtArea As DataTable = Nothing
-            Dim keyIndex As Integer
+            Dim useAddCodeEda As Integer
             showAndUseKeys = Nothing
-            defaultShow = 1
-            defaultUseKey = 1
 
             btnSearch.CssClass = cCssSearchNormal
 
@@ -156,13 +153,13 @@ Partial Public Class inspection
             success = (message.Length = 0)
 
             If success Then
-                message = SetListLayout(sqlConnection, 0)
+                message = SetListLayout(sqlConnection, STATE_INSPECTION)
                 success = (message.Length = 0)
             End If
 
             If success Then
-                keyIndex = &H80000000
-                showAndUseKeys = GetFlagShowAndUseKey(sqlConnection, message, defaultUseKey, defaultShow, keyIndex)
+                useAddCodeEda = Integer.MinValue
+                showAndUseKeys = GetFlagShowAndUseKey(sqlConnection, message, useBookNumber, useTownCode, useAddCodeEda)
                 success = Not showAndUseKeys Is Nothing
             End If
 
@@ -170,14 +167,14 @@ Partial Public Class inspection
             ' btnEndInputNum_Click checks for "DE" to disable them again after it re-enables the
             ' whole view.
             If success Then
-                If defaultShow <> 1 Then
+                If useTownCode <> 1 Then
                     btnSelectTown.Enabled = False
                     btnSelectTown.CssClass = btnSelectTown.CssClass & "DE"
                     txtTownCode.ReadOnly = True
                     txtTownCode.CssClass = txtTownCode.CssClass & "NU"
                     txtTownName.CssClass = txtTownName.CssClass & "NU"
                 End If
-                If defaultUseKey <> 1 Then
+                If useBookNumber <> 1 Then
                     btnBook.Enabled = False
                     btnBook.CssClass = btnBook.CssClass & "DE"
                     btnSearchBookPrev.Enabled = False
@@ -195,12 +192,12 @@ Partial Public Class inspection
             End If
 
             If success Then
-                dtArea = GetTableArea(sqlConnection, 0, message, "")
+                dtArea = GetTableArea(sqlConnection, TABLE_AREA_町丁目, message, "")
                 success = dtArea IsNot Nothing
 
                 If (success) Then
 
-                    SetSelectItems(sprSelectTown, dtArea, 0)
+                    SetSelectItems(sprSelectTown, dtArea, TABLE_AREA_町丁目)
                     dtArea.Dispose()
                     dtArea = Nothing
                 End If
@@ -208,11 +205,11 @@ Partial Public Class inspection
             End If
 
             If success Then
-                dtArea = GetTableArea(sqlConnection, 1, message, "")
+                dtArea = GetTableArea(sqlConnection, TABLE_AREA_投票区, message, "")
                 success = (dtArea IsNot Nothing)
 
                 If (success) Then
-                    SetSelectItems(sprSelectWard, dtArea, 1)
+                    SetSelectItems(sprSelectWard, dtArea, TABLE_AREA_投票区)
                     dtArea.Dispose()
                     dtArea = Nothing
                 End If
@@ -307,37 +304,37 @@ Partial Public Class inspection
 
         Dim numButton As Button = DirectCast(sender, Button)
         Dim messageNumArea As String
-        Dim dateChanged As Boolean
+        Dim isChanged As Boolean
 
-        Dim messageName As String
+        Dim findKey As String
 
         Dim codeNumbers() As String
-        Dim messageSessionKeyName As String
+        Dim findSessionKey As String
 
-        Dim iNumIndex As Integer = &H80000000
+        Dim iNumIndex As Integer = Integer.MinValue
         If numButton.Equals(btnBook) Then
-            iNumIndex = 1
+            iNumIndex = enmTargetNumberKind.簿冊
         ElseIf numButton.Equals(btnPage) Then
-            iNumIndex = 2
+            iNumIndex = enmTargetNumberKind.頁
         End If
 
-        messageSessionKeyName = String.Empty
+        findSessionKey = String.Empty
         Select Case iNumIndex
-            Case 1
-                messageSessionKeyName = "S_LAST_BOOK_FIND"
-            Case 2
-                messageSessionKeyName = "S_LAST_PAGE_FIND"
+            Case enmTargetNumberKind.簿冊
+                findSessionKey = "S_LAST_BOOK_FIND"
+            Case enmTargetNumberKind.頁
+                findSessionKey = "S_LAST_PAGE_FIND"
         End Select
 
-        ' messageName holds the town code plus only the levels above the one being entered. Lower
+        ' findKey holds the town code plus only the levels above the one being entered. Lower
         ' codes are blanked. Example: town "012" with ward "3" and book "15" gives "012.3" for the
         ' book button and "012.3.15" for the page button.
         Dim selectedTownCode As String = GetSearchTownCode()
         codeNumbers = GetSearchNumberCodes()
-        messageName = selectedTownCode
+        findKey = selectedTownCode
         For i As Integer = 0 To (codeNumbers.Length - 1)
             If i < iNumIndex Then
-                messageName = messageName & "." & codeNumbers(i)
+                findKey = findKey & "." & codeNumbers(i)
             Else
                 codeNumbers(i) = String.Empty
             End If
@@ -345,25 +342,25 @@ Partial Public Class inspection
 
         ' The changed flag is true when that prefix differs from the one stored after the last
         ' successful call for this button. The key is saved only when no error came back.
-        dateChanged = (GetSessionStr(messageSessionKeyName).Equals(messageName) = False)
+        isChanged = (GetSessionStr(findSessionKey).Equals(findKey) = False)
 
-        messageNumArea = SetInputNumberAreaMessage(dateChanged, iNumIndex, selectedTownCode, codeNumbers(0), codeNumbers(1))
+        messageNumArea = SetInputNumberAreaMessage(isChanged, iNumIndex, selectedTownCode, codeNumbers(0), codeNumbers(1))
 
         If messageNumArea.Length > 0 Then
             SetDBError(messageNumArea)
         Else
-            SaveSessionStr(messageSessionKeyName, messageName)
+            SaveSessionStr(findSessionKey, findKey)
 
             ' textのデフォルト値セット	txtbooknum/pagenum
-            Dim defaultInputValue As Integer = &H80000000
+            Dim defaultInputValue As Integer = Integer.MinValue
             Dim defaultStr As String
             Dim numMax As Integer
             Dim defaultMaxValue As Integer
             Dim txtPageBook As TextBox = Nothing
             Select Case iNumIndex
-                Case 1
+                Case enmTargetNumberKind.簿冊
                     txtPageBook = txtBookNum
-                Case 2
+                Case enmTargetNumberKind.頁
                     txtPageBook = txtPageNum
             End Select
 
@@ -384,7 +381,7 @@ Partial Public Class inspection
 
             End If
 
-            If defaultInputValue = &H80000000 Then
+            If defaultInputValue = Integer.MinValue Then
                 txtInputNum.Value = String.Empty
             Else
                 txtInputNum.Value = defaultInputValue.ToString
@@ -396,7 +393,7 @@ Partial Public Class inspection
 
             ' The main view is disabled while the panel is open. btnEndInputNum_Click enables it
             ' again.
-            ChangeControlsEnabled(mtvInspection.Views(0), False)
+            ChangeControlsEnabled(mtvInspection.Views(enmViewIndex.INSPECTION_MAIN), False)
 
         End If
     End Sub
@@ -406,8 +403,8 @@ Partial Public Class inspection
     ''' </summary>
     Protected Sub btnEndInputNum_Click(sender As Object, e As EventArgs) Handles btnEndInputNum.Click
 
-        Dim valueOld As Integer = &H80000000
-        Dim valueNew As Integer = &H80000000
+        Dim valueNew As Integer = Integer.MinValue
+        Dim valueOld As Integer = Integer.MinValue
         Dim formatGG As DateTimeFormatInfo = GetFormatGG()
         Dim text As String
         Dim txtPageBook As TextBox
@@ -418,23 +415,23 @@ Partial Public Class inspection
             text = txtPageBook.Text
             ' Whatever TryIntegerParse leaves in text is written back to the box. An unparsable
             ' value leaves Integer.MinValue, so two empty values count as equal.
-            TryIntegerParse(text, formatGG, valueNew)
+            TryIntegerParse(text, formatGG, valueOld)
             txtPageBook.Text = text
         Else
             txtPageBook = txtPageNum
             text = txtPageBook.Text
-            TryIntegerParse(text, formatGG, valueNew)
+            TryIntegerParse(text, formatGG, valueOld)
             txtPageBook.Text = text
         End If
         With txtInputNum
             text = .Value
-            TryIntegerParse(text, formatGG, valueOld)
+            TryIntegerParse(text, formatGG, valueNew)
             .Value = text
         End With
 
         ' The list is cleared and the search button is highlighted only when the entered number
         ' differs from the box value.
-        If valueOld <> valueNew Then
+        If valueNew <> valueOld Then
             ClearList()
             btnSearch.CssClass = cCssSearchActive
         End If
@@ -447,7 +444,7 @@ Partial Public Class inspection
 
         ' Re-enabling the view turns on every control. The checks below turn off again the ones
         ' marked "DE" in Page_Load.
-        ChangeControlsEnabled(mtvInspection.Views(0), True)
+        ChangeControlsEnabled(mtvInspection.Views(enmViewIndex.INSPECTION_MAIN), True)
 
         If btnSelectTown.CssClass.IndexOf("DE") >= 0 Then
             btnSelectTown.Enabled = False
@@ -480,15 +477,15 @@ Partial Public Class inspection
         Dim bSuccess As Boolean
         Dim buttonMove As Button = DirectCast(sender, Button)
         If buttonMove.Equals(btnSearchWardPrev) Then
-            nMove = enmSearchAction.SECTION_NUMBER
+            nMove = enmSearchAction.WARD_DECREASE
         ElseIf buttonMove.Equals(btnSearchWardNext) Then
             nMove = enmSearchAction.WARD_INCREASE
         ElseIf buttonMove.Equals(btnSearchBookPrev) Then
-            nMove = enmSearchAction.SECTION_BOOK
+            nMove = enmSearchAction.BOOK_DECREASE
         ElseIf buttonMove.Equals(btnSearchBookNext) Then
             nMove = enmSearchAction.BOOK_INCREASE
         ElseIf buttonMove.Equals(btnSearchPagePrev) Then
-            nMove = enmSearchAction.SECTION_PAGE
+            nMove = enmSearchAction.PAGE_DECREASE
         ElseIf buttonMove.Equals(btnSearchPageNext) Then
             nMove = enmSearchAction.PAGE_INCREASE
         Else
@@ -504,10 +501,10 @@ Partial Public Class inspection
             Case Is >= enmSearchAction.SECTION_PAGE
                 ' Do Nothing
             Case Is >= enmSearchAction.SECTION_BOOK
-                codeNumbers(2) = &H80000000
-            Case Is >= enmSearchAction.SECTION_NUMBER
-                codeNumbers(1) = &H80000000
-                codeNumbers(2) = &H80000000
+                codeNumbers(2) = Integer.MinValue
+            Case Is >= enmSearchAction.SECTION_WARD
+                codeNumbers(1) = Integer.MinValue
+                codeNumbers(2) = Integer.MinValue
         End Select
 
         bSuccess = True
@@ -518,7 +515,7 @@ Partial Public Class inspection
 
         Dim isDirectSearch As Boolean
 
-        Dim countTableCell As Integer
+        Dim upperBound As Integer
 
 
         sqlConnection = CreateConnection()
@@ -542,7 +539,7 @@ Partial Public Class inspection
 
         isDirectSearch = False
 
-        Dim joinColumnTable() As String
+        Dim castColumns() As String
         Dim minNumber() As Integer
 
         Dim numIndex As Integer
@@ -551,12 +548,12 @@ Partial Public Class inspection
         Dim sortType() As String
 
         If (bSuccess) Then
-            ReDim joinColumnTable(2)
+            ReDim castColumns(2)
             ' These fragments carry leading and trailing spaces. The string concatenation below,
             ' including "ORDER BY", depends on them for valid SQL.
-            joinColumnTable(0) = " CAST(d.[d_tou] AS Integer) "
-            joinColumnTable(1) = " CAST(d.[d_bo] AS Integer) "
-            joinColumnTable(2) = " CAST(d.[d_pj] AS Integer) "
+            castColumns(0) = " CAST(d.[d_tou] AS Integer) "
+            castColumns(1) = " CAST(d.[d_bo] AS Integer) "
+            castColumns(2) = " CAST(d.[d_pj] AS Integer) "
 
             ReDim sortType(2)
 
@@ -564,11 +561,11 @@ Partial Public Class inspection
             ' MaxLength 2 gives 1000.
             Select Case nMove
                 Case Is >= enmSearchAction.SECTION_PAGE
-                    countTableCell = CInt(Math.Pow(10, txtPageNum.MaxLength + 1))
+                    upperBound = CInt(Math.Pow(10, txtPageNum.MaxLength + 1))
                 Case Is >= enmSearchAction.SECTION_BOOK
-                    countTableCell = CInt(Math.Pow(10, txtBookNum.MaxLength + 1))
+                    upperBound = CInt(Math.Pow(10, txtBookNum.MaxLength + 1))
                 Case Else
-                    countTableCell = CInt(Math.Pow(10, txtWardCode.MaxLength + 1))
+                    upperBound = CInt(Math.Pow(10, txtWardCode.MaxLength + 1))
             End Select
 
             ReDim minNumber(2)
@@ -579,9 +576,9 @@ Partial Public Class inspection
             Dim sqlCommand As String
             ' TOP 1 over distinct ward/book/page groups returns the single neighbouring triple.
             sqlCommand = "SELECT TOP 1"
-            sqlCommand = sqlCommand & joinColumnTable(0) & "AS [投票区]"
-            sqlCommand = sqlCommand & "," & joinColumnTable(1) & "AS [簿冊]"
-            sqlCommand = sqlCommand & "," & joinColumnTable(2) & "AS [頁]"
+            sqlCommand = sqlCommand & castColumns(0) & "AS [投票区]"
+            sqlCommand = sqlCommand & "," & castColumns(1) & "AS [簿冊]"
+            sqlCommand = sqlCommand & "," & castColumns(2) & "AS [頁]"
             sqlCommand = sqlCommand & " FROM E_ELNOLIO d"
             sqlCommand = sqlCommand & GetAreaSqlWhere()
 
@@ -599,7 +596,7 @@ Partial Public Class inspection
             ' lowest page.
             For nNumIndex As Integer = 0 To codeNumbers.Length - 1
 
-                numIndex = 10 + (nNumIndex * 2)
+                numIndex = enmSearchAction.SECTION_NUMBER + (nNumIndex * 2)
                 Select Case nMove
                     Case numIndex ' 前ボタン
 
@@ -607,38 +604,38 @@ Partial Public Class inspection
                         ' order to find the nearest lower value. Without one, it takes the lowest
                         ' value in range.
                         If codeNumbers(nNumIndex) >= minNumber(nNumIndex) Then
-                            sqlCommand = sqlCommand & " AND" & joinColumnTable(nNumIndex) & "< " & codeNumbers(nNumIndex).ToString
+                            sqlCommand = sqlCommand & " AND" & castColumns(nNumIndex) & "< " & codeNumbers(nNumIndex).ToString
                             sortType(nNumIndex) = "DESC"
                         Else
-                            sqlCommand = sqlCommand & " AND" & joinColumnTable(nNumIndex) & "< " & countTableCell.ToString
+                            sqlCommand = sqlCommand & " AND" & castColumns(nNumIndex) & "< " & upperBound.ToString
                             sortType(nNumIndex) = "ASC"
                         End If
                         ' This lower bound keeps results at or above this level's minimum.
-                        sqlCommand = sqlCommand & " AND" & joinColumnTable(nNumIndex) & "> " & (minNumber(nNumIndex) - 1).ToString
+                        sqlCommand = sqlCommand & " AND" & castColumns(nNumIndex) & "> " & (minNumber(nNumIndex) - 1).ToString
 
                     Case numIndex + 1 ' 次ボタン
 
                         If codeNumbers(nNumIndex) >= minNumber(nNumIndex) Then
-                            sqlCommand = sqlCommand & " AND" & joinColumnTable(nNumIndex) & "> " & codeNumbers(nNumIndex).ToString
+                            sqlCommand = sqlCommand & " AND" & castColumns(nNumIndex) & "> " & codeNumbers(nNumIndex).ToString
                         Else
-                            sqlCommand = sqlCommand & " AND" & joinColumnTable(nNumIndex) & "> " & (minNumber(nNumIndex) - 1).ToString
+                            sqlCommand = sqlCommand & " AND" & castColumns(nNumIndex) & "> " & (minNumber(nNumIndex) - 1).ToString
                         End If
-                        sqlCommand = sqlCommand & " AND" & joinColumnTable(nNumIndex) & "< " & countTableCell.ToString
+                        sqlCommand = sqlCommand & " AND" & castColumns(nNumIndex) & "< " & upperBound.ToString
                         sortType(nNumIndex) = "ASC"
 
                     ' Levels above the moving one are held at their current values.
                     Case Is >= numIndex + 2
-                        sqlCommand = sqlCommand & " AND" & joinColumnTable(nNumIndex) & "= " & codeNumbers(nNumIndex).ToString
+                        sqlCommand = sqlCommand & " AND" & castColumns(nNumIndex) & "= " & codeNumbers(nNumIndex).ToString
                         sortType(nNumIndex) = "ASC"
                 End Select
             Next
-            sqlCommand = sqlCommand & " GROUP BY" & joinColumnTable(0)
-            sqlCommand = sqlCommand & "," & joinColumnTable(1)
-            sqlCommand = sqlCommand & "," & joinColumnTable(2)
+            sqlCommand = sqlCommand & " GROUP BY" & castColumns(0)
+            sqlCommand = sqlCommand & "," & castColumns(1)
+            sqlCommand = sqlCommand & "," & castColumns(2)
 
-            sqlCommand = sqlCommand & "ORDER BY" & joinColumnTable(0) & sortType(0)
-            sqlCommand = sqlCommand & "," & joinColumnTable(1) & sortType(1)
-            sqlCommand = sqlCommand & "," & joinColumnTable(2) & sortType(2)
+            sqlCommand = sqlCommand & "ORDER BY" & castColumns(0) & sortType(0)
+            sqlCommand = sqlCommand & "," & castColumns(1) & sortType(1)
+            sqlCommand = sqlCommand & "," & castColumns(2) & sortType(2)
 
             sqlCommand = sqlCommand & ";"
 
@@ -655,15 +652,15 @@ Partial Public Class inspection
 
                 Else
                     Select Case nMove
-                        Case enmSearchAction.SECTION_NUMBER
+                        Case enmSearchAction.WARD_DECREASE
                             hidMessage.Value = "前の投票区の情報は存在しません。"
                         Case enmSearchAction.WARD_INCREASE
                             hidMessage.Value = "次の投票区の情報は存在しません。"
-                        Case enmSearchAction.SECTION_BOOK
+                        Case enmSearchAction.BOOK_DECREASE
                             hidMessage.Value = "前の簿冊の情報は存在しません。"
                         Case enmSearchAction.BOOK_INCREASE
                             hidMessage.Value = "次の簿冊の情報は存在しません。"
-                        Case enmSearchAction.SECTION_PAGE
+                        Case enmSearchAction.PAGE_DECREASE
                             hidMessage.Value = "前の頁の情報は存在しません。"
                         Case enmSearchAction.PAGE_INCREASE
                             hidMessage.Value = "次の頁の情報は存在しません。"
@@ -704,14 +701,14 @@ Partial Public Class inspection
     Protected Sub btnListPagePrev_Click(sender As Object, e As EventArgs) Handles btnListPagePrev.Click, btnListPageNext.Click
 
         Dim message As String
-        Dim message2 As String = String.Empty
+        Dim messageInfo As String = String.Empty
 
-        message = ActionListPageButton(sender, message2, "")
+        message = ActionListPageButton(sender, messageInfo, "")
         If (message.Length > 0) Then
             SetDBError(message)
         Else
-            If (message2.Length > 0) Then
-                hidMessage.Value = message2
+            If (messageInfo.Length > 0) Then
+                hidMessage.Value = messageInfo
             End If
         End If
 
@@ -749,11 +746,11 @@ Partial Public Class inspection
             Dim dtArea As DataTable = Nothing
 
             If (success And isTown) Then
-                dtArea = GetTableArea(sqlConnection, 0, message, selectedCode)
+                dtArea = GetTableArea(sqlConnection, TABLE_AREA_町丁目, message, selectedCode)
                 success = (dtArea IsNot Nothing)
 
                 If (success) Then
-                    SetSelectItems(sprSelectTown, dtArea, 0)
+                    SetSelectItems(sprSelectTown, dtArea, TABLE_AREA_町丁目)
                     dtArea.Dispose()
                     dtArea = Nothing
                     ' The filter key is saved only after a successful load, so a failed load is
@@ -763,11 +760,11 @@ Partial Public Class inspection
             End If
 
             If (success And Not isTown) Then
-                dtArea = GetTableArea(sqlConnection, 1, message, selectedCode)
+                dtArea = GetTableArea(sqlConnection, TABLE_AREA_投票区, message, selectedCode)
                 success = (dtArea IsNot Nothing)
 
                 If (success) Then
-                    SetSelectItems(sprSelectWard, dtArea, 1)
+                    SetSelectItems(sprSelectWard, dtArea, TABLE_AREA_投票区)
                     dtArea.Dispose()
                     dtArea = Nothing
                     SaveSessionStr("S_LAST_WARD_FIND", selectedCode)
@@ -844,7 +841,7 @@ Fin:
     ''' </summary>
     Protected Sub btnSelectEnd_Click(sender As Object, e As EventArgs) Handles btnSelectDecisionTown.Click, btnSelectDecisionWard.Click
 
-        Dim selectedIndex As Integer
+        Dim currentCode As Integer
         Dim success As Boolean
         Dim textBoxCode As TextBox
         Dim textBoxName As TextBox
@@ -863,28 +860,28 @@ Fin:
             GoTo Fin
         End If
 
-        selectedIndex = &H80000000
+        currentCode = Integer.MinValue
         Dim formatGG As DateTimeFormatInfo = GetFormatGG()
         Dim code As String
         Dim isSelected As Boolean
 
 
-        ' selectedIndex holds the code that is in the box now. It is compared with the selected
+        ' currentCode holds the code that is in the box now. It is compared with the selected
         ' row to decide whether the list becomes stale.
         With textBoxCode
             code = .Text
-            TryIntegerParse(code, formatGG, selectedIndex)
+            TryIntegerParse(code, formatGG, currentCode)
             .Text = code
         End With
 
         isSelected = False
 
         If (-1 < selection.SelectedIndex) Then
-            Dim oldValue As Integer = &H80000000
+            Dim selectedCode As Integer = Integer.MinValue
 
             With selection.SelectedRow.Cells(1)
                 code = .Text
-                success = TryIntegerParse(code, formatGG, oldValue)
+                success = TryIntegerParse(code, formatGG, selectedCode)
                 .Text = code
             End With
 
@@ -895,7 +892,7 @@ Fin:
                     textBoxName.Text = selection.SelectedRow.Cells(2).Text
                 End If
 
-                If selectedIndex <> oldValue Then
+                If currentCode <> selectedCode Then
                     ClearList()
                     btnSearch.CssClass = cCssSearchActive
                 End If
@@ -913,7 +910,7 @@ Fin:
             success = (message.Length = 0)
             If success Then
                 message = SetFlagDirectSearch(sqlConnection)
-                success = (String.IsNullOrEmpty(message) = False)
+                success = (message.Length = 0)
             End If
             CloseConnection(sqlConnection)
             sqlConnection = Nothing
@@ -1006,12 +1003,12 @@ Fin:
                 If (.Rows.Count > 0) Then
                     ' The boxes are filled from the saved entry for the displayed list page. Items
                     ' 2 to 4 of its string array are the ward, book and page.
-                    Dim insStructBook As ArrayList = DirectCast(mListSave(mListPage), ArrayList)
-                    Dim strStructBook() As String = DirectCast(insStructBook(1), String())
-                    If (strStructBook IsNot Nothing) Then
-                        txtWardCode.Text = strStructBook(2)
-                        txtBookNum.Text = strStructBook(3)
-                        txtPageNum.Text = strStructBook(4)
+                    Dim pageEntries As ArrayList = DirectCast(mListSave(mListPage), ArrayList)
+                    Dim firstKeys() As String = DirectCast(pageEntries(1), String())
+                    If (firstKeys IsNot Nothing) Then
+                        txtWardCode.Text = firstKeys(TAG_INDEX_投票区)
+                        txtBookNum.Text = firstKeys(TAG_INDEX_簿冊番号)
+                        txtPageNum.Text = firstKeys(TAG_INDEX_頁番号)
                     End If
                 End If
             End With
@@ -1093,7 +1090,6 @@ Fin:
         Dim message As String
 
         sqlCommand = "SELECT COUNT(*)AS [件数] FROM E_ELNOLIO d"
-        Dim isFirstAdd As Boolean = False
 
         sqlCommand = sqlCommand & GetAreaSqlWhere()
 
