@@ -36,7 +36,7 @@ Partial Public Class layout
         ' マルチビュー参照
         Me.mMultiView = Me.mtvLayout
         ' The base class switches to this view when a database error is set.
-        Me.mDBErrorIndex = CInt(enmViewIndex.DB_ERROR)
+        Me.mDBErrorIndex = enmViewIndex.DB_ERROR
 
         ' データベースエラーメッセージ参照
         Me.mDBErrorMsg = Me.lblDBErrorMsg
@@ -101,28 +101,25 @@ Partial Public Class layout
     ''' <returns>レイアウト一覧 DataTable</returns>
     Private Function CreateSampleData(ByVal intDataCount As Integer) As DataTable
 
-        Dim fOpen As Boolean = True
         Dim strErrMsg As String = String.Empty
         Dim tblSample As DataTable = Nothing
         Dim drSample As DataRow
         Dim drRow As DataRow
         Dim cnnLayout As SqlConnection = Me.CreateConnection()
         Dim tblChanges As DataTable
-        Dim tblSubChanges() As DataTable
+        Dim tblTranslates() As DataTable
         Dim intTable As Integer
 
         ' DB接続
         strErrMsg = Me.OpenConnection(cnnLayout)
-        fOpen = (strErrMsg.Length = 0)
 
         ' Read once, so every row shares the same browse time and reference year.
         Dim nowDateTime As DateTime = DateTime.Now
-        Dim jp As DateTimeFormatInfo = Me.GetFormatJP()
         Dim gg As DateTimeFormatInfo = Me.GetFormatGG()
         ' One Random is shared by all rows. New instances created in the same tick on .NET
         ' Framework can share a seed and repeat values.
         Dim randInt As Random = New Random()
-        Dim intYoung As Integer = 0
+        Dim intAge As Integer = 0
         Dim tblArea As DataTable
         Dim strZero As String
         Dim intIndex As Integer
@@ -198,7 +195,7 @@ Partial Public Class layout
         drSample("閲覧日時") = nowDateTime
         drSample("台帳番号") = 0
 
-        For intTable = 0 To 1
+        For intTable = TABLE_AREA_町丁目 To TABLE_AREA_投票区
 
             ' 自治体の最終コードの桁数を取得する
             tblArea = Me.GetTableArea(cnnLayout, intTable, Nothing, "")
@@ -213,7 +210,7 @@ Partial Public Class layout
                     strZero = New StringBuilder().Append("0"c, tblArea.Rows(tblArea.Rows.Count - 1)("Value").ToString().Trim().Length).ToString()
 
                     ' Table 0 sizes the town code and table 1 sizes the voting district.
-                    If intTable = 0 Then
+                    If intTable = TABLE_AREA_町丁目 Then
                         ' 町丁目コードの場合
                         drSample("町丁目コード") = strZero
                     Else
@@ -228,20 +225,21 @@ Partial Public Class layout
         Next intTable
 
         ' 性別,続柄等の空テーブル作成
-        ReDim tblSubChanges(2)
+        ReDim tblTranslates(TABLE_TRANS_属性)
         ' One cursor per lookup table. The cursors live across rows, so the codes cycle. With two
         ' gender rows, the rows get 0,1,0,1 and so on.
         Dim arrIndex(2) As Integer
 
-        For intTable = 0 To tblSubChanges.Length - 1
+        For intTable = 0 To tblTranslates.Length - 1
             ' Tables 0, 1 and 2 are gender, relationship and attribute, matching the Select below.
-            tblSubChanges(intTable) = Me.GetTableTranslate(cnnLayout, intTable, Nothing)
+            tblTranslates(intTable) = Me.GetTableTranslate(cnnLayout, intTable, Nothing)
         Next intTable
 
         ' 住所異動訂正データチェック
         tblChanges = Me.GetTableChanges(cnnLayout, strErrMsg)
 
-        Dim intDay As Integer
+        Dim intCode As Integer
+        Dim intChangeCode As Integer
         For intIndex = 0 To intDataCount - 1
 
             ' インスタンス作成
@@ -255,32 +253,32 @@ Partial Public Class layout
             Next intColoum
 
             ' 生年月日対応
-            intYoung = randInt.Next(20, 100)
+            intAge = randInt.Next(20, 100)
             ' The age runs from 20 to 99, giving a birth date of January 1 of the current year
             ' minus that age.
-            drRow("生年月日") = String.Concat((nowDateTime.Year - intYoung).ToString("0000"), "0101")
+            drRow("生年月日") = String.Concat((nowDateTime.Year - intAge).ToString("0000"), "0101")
 
             ' 性別,続柄等対応
-            For intTable = 0 To tblSubChanges.Length - 1
+            For intTable = 0 To tblTranslates.Length - 1
 
                 ' 存在する場合 
-                If tblSubChanges(intTable) IsNot Nothing AndAlso tblSubChanges(intTable).Rows.Count > 0 Then
+                If tblTranslates(intTable) IsNot Nothing AndAlso tblTranslates(intTable).Rows.Count > 0 Then
 
                     ' データ行を超えている場合
-                    If arrIndex(intTable) >= tblSubChanges(intTable).Rows.Count Then arrIndex(intTable) = 0
+                    If arrIndex(intTable) >= tblTranslates(intTable).Rows.Count Then arrIndex(intTable) = 0
 
                     ' 該当セット
                     Select Case intTable
-                        Case 0
+                        Case TABLE_TRANS_性別
                             ' 性別の場合
-                            drRow("性別") = tblSubChanges(intTable).Rows(arrIndex(intTable))("Text").ToString()
-                        Case 1
+                            drRow("性別") = tblTranslates(intTable).Rows(arrIndex(intTable))("Text").ToString()
+                        Case TABLE_TRANS_続柄
                             ' 続柄の場合
-                            drRow("続柄コード") = tblSubChanges(intTable).Rows(arrIndex(intTable))("Value").ToString()
-                            drRow("続柄") = tblSubChanges(intTable).Rows(arrIndex(intTable))("Text").ToString()
-                        Case 2
+                            drRow("続柄コード") = tblTranslates(intTable).Rows(arrIndex(intTable))("Value").ToString()
+                            drRow("続柄") = tblTranslates(intTable).Rows(arrIndex(intTable))("Text").ToString()
+                        Case TABLE_TRANS_属性
                             ' 属性の場合
-                            drRow("属性") = tblSubChanges(intTable).Rows(arrIndex(intTable))("Text").ToString()
+                            drRow("属性") = tblTranslates(intTable).Rows(arrIndex(intTable))("Text").ToString()
                     End Select
 
                     arrIndex(intTable) += 1
@@ -294,29 +292,29 @@ Partial Public Class layout
                 ' take code 13. Odd rows keep the zero dates and empty reasons of the base row.
                 Select Case intIndex Mod 4
                     Case 0
-                        intColoum = 12  ' 閲覧時
+                        intChangeCode = CODE_CHANGES_県外転出
                     Case Else
-                        intColoum = 13  ' 住基異動
+                        intChangeCode = CODE_CHANGES_県内転出
                 End Select
 
                 For intTable = 0 To tblChanges.Rows.Count - 1
 
-                    intDay = 0
+                    intCode = 0
 
                     ' The first row whose parsed Value equals the chosen code wins. If no row
                     ' matches, this row gets no move record.
-                    If Me.TryIntegerParse(tblChanges.Rows(intTable)("Value").ToString(), gg, intDay) AndAlso intDay = intColoum Then
+                    If Me.TryIntegerParse(tblChanges.Rows(intTable)("Value").ToString(), gg, intCode) AndAlso intCode = intChangeCode Then
                         drRow("転出異動事由") = tblChanges.Rows(intTable)("Value").ToString()
                         ' Random.Next excludes its upper bound, so the date falls 15 to 89 days
                         ' before the shared current time.
                         drRow("転出異動日") = nowDateTime.AddDays(0 - randInt.Next(15, 90)).ToString("yyyyMMdd", gg)
                         drRow("異動先自治体コード") = "00000"
 
-                        Select Case intColoum
-                            Case 12
+                        Select Case intChangeCode
+                            Case CODE_CHANGES_県外転出
                                 drRow("異動先住所1") = "□□県□□市□□□町□□番□□号"
                                 drRow("異動先住所2") = "□□□□□□"
-                            Case 13
+                            Case CODE_CHANGES_県内転出
                                 drRow("異動先住所1") = "△△市△△△町△△番△△号"
                                 drRow("異動先住所2") = "△△△△△△"
                         End Select
