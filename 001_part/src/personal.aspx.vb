@@ -149,7 +149,7 @@ Partial Public Class personal
             If (blnContinue) Then
 
                 ''一覧のレイアウト設定
-                wErrMsg = SetListLayout(sqlTranConnect, 1)
+                wErrMsg = SetListLayout(sqlTranConnect, STATE_PERSONAL)
                 blnContinue = wErrMsg.Length = 0
 
             End If
@@ -200,14 +200,14 @@ Partial Public Class personal
             ''ヘッダー表示に必要な町丁目情報の取得
             If blnContinue Then
 
-                dtTown = GetTableArea(sqlTranConnect, 0, wErrMsg)
+                dtTown = GetTableArea(sqlTranConnect, TABLE_AREA_町丁目, wErrMsg)
                 blnContinue = dtTown IsNot Nothing
 
                 '''
                 ''一覧に設定
                 If blnContinue Then
 
-                    SetSelectItems(sprSelectTown, dtTown, 0)
+                    SetSelectItems(sprSelectTown, dtTown, TABLE_AREA_町丁目)
                     dtTown.Dispose()
                     dtTown = Nothing
 
@@ -219,14 +219,14 @@ Partial Public Class personal
             ''ヘッダー表示に必要な投票区情報の取得
             If blnContinue Then
 
-                dtTown = GetTableArea(sqlTranConnect, 1, wErrMsg)
+                dtTown = GetTableArea(sqlTranConnect, TABLE_AREA_投票区, wErrMsg)
                 blnContinue = dtTown IsNot Nothing
 
                 '''
                 ''一覧に設定
                 If blnContinue Then
 
-                    SetSelectItems(sprSelectWard, dtTown, 1)
+                    SetSelectItems(sprSelectWard, dtTown, TABLE_AREA_投票区)
                     dtTown.Dispose()
                     dtTown = Nothing
 
@@ -449,7 +449,7 @@ Partial Public Class personal
 
         Dim Sender_Obj As Button = CType(sender, Button)
 
-        Dim InputNumberArea As String
+        Dim wErrMsg As String
         Dim blnDiff As Boolean
 
         '''
@@ -457,92 +457,92 @@ Partial Public Class personal
         Dim wIntArea As Integer = Integer.MinValue
         If Sender_Obj.Equals(btnBook) Then
 
-            wIntArea = 1
+            wIntArea = enmTargetNumberKind.簿冊
 
         ElseIf Sender_Obj.Equals(btnPage) Then
 
-            wIntArea = 2
+            wIntArea = enmTargetNumberKind.頁
 
         ElseIf Sender_Obj.Equals(btnLine) Then
 
-            wIntArea = 3
+            wIntArea = enmTargetNumberKind.行
 
         End If
         '''
 
         Dim wInputNumSessKey As String = String.Empty
         Select Case wIntArea
-            Case 1
+            Case enmTargetNumberKind.簿冊
                 wInputNumSessKey = "S_LAST_BOOK_FIND"
-            Case 2
+            Case enmTargetNumberKind.頁
                 wInputNumSessKey = "S_LAST_PAGE_FIND"
-            Case 3
+            Case enmTargetNumberKind.行
                 wInputNumSessKey = "S_LAST_LINE_FIND"
         End Select
-        Dim strCompleteString As String
-        Dim wStr As String
-        Dim Key() As String
-        strCompleteString = GetSearchTownCode()
-        Key = GetSearchNumberCodes()
+        Dim strTownCode As String
+        Dim wFindKey As String
+        Dim strNumberCodes() As String
+        strTownCode = GetSearchTownCode()
+        strNumberCodes = GetSearchNumberCodes()
 
-        wStr = strCompleteString
-        For iKey As Integer = 0 To Key.Length - 1
+        wFindKey = strTownCode
+        For iKey As Integer = 0 To strNumberCodes.Length - 1
             If iKey < wIntArea Then
-                wStr = wStr & "." & Key(iKey)
+                wFindKey = wFindKey & "." & strNumberCodes(iKey)
             Else
-                Key(iKey) = String.Empty
+                strNumberCodes(iKey) = String.Empty
             End If
         Next
-        blnDiff = Not GetSessionStr(wInputNumSessKey).Equals(wStr)
-        InputNumberArea = SetInputNumberAreaMessage(blnDiff, wIntArea, strCompleteString, Key(0), Key(1), Key(2))
-        If (InputNumberArea.Length > 0) Then
+        blnDiff = Not GetSessionStr(wInputNumSessKey).Equals(wFindKey)
+        wErrMsg = SetInputNumberAreaMessage(blnDiff, wIntArea, strTownCode, strNumberCodes(0), strNumberCodes(1), strNumberCodes(2))
+        If (wErrMsg.Length > 0) Then
 
-            SetDBError(InputNumberArea)
+            SetDBError(wErrMsg)
 
         Else
 
-            SaveSessionStr(wInputNumSessKey, wStr)
+            SaveSessionStr(wInputNumSessKey, wFindKey)
 
             ''表示桁数計算用の数値
-            Dim intSqlNumSuperscript As Integer
+            Dim intUpperBound As Integer
             ''表示可能状態の番号
-            Dim int As Integer = Integer.MinValue
-            Dim Obj_KanaText As TextBox = Nothing
+            Dim intNumber As Integer = Integer.MinValue
+            Dim txtTargetNum As TextBox = Nothing
             ''表示可能状態の番号（文字列）
             Dim strNumber As String
 
             ''入力されている番号のテキストボックスを特定
             Select Case wIntArea
 
-                Case 1
+                Case enmTargetNumberKind.簿冊
 
-                    Obj_KanaText = txtBookNum
+                    txtTargetNum = txtBookNum
 
-                Case 2
+                Case enmTargetNumberKind.頁
 
-                    Obj_KanaText = txtPageNum
+                    txtTargetNum = txtPageNum
 
-                Case 3
+                Case enmTargetNumberKind.行
 
-                    Obj_KanaText = txtLineNum
+                    txtTargetNum = txtLineNum
 
             End Select
 
-            strNumber = Obj_KanaText.Text.Trim()
+            strNumber = txtTargetNum.Text.Trim()
 
             ''文字列を数値に変換し、桁数内であればその数値
             ''桁数を越えている場合は、範囲内最大数値に再指定する
             ''その他の場合未入力状態となる
-            If strNumber.Length > 0 AndAlso TryIntegerParse(strNumber, int) Then
+            If strNumber.Length > 0 AndAlso TryIntegerParse(strNumber, intNumber) Then
 
                 ''表示桁数に該当する数値を取得（SQLに合わせて桁数に＋１）
-                intSqlNumSuperscript = CInt(Math.Pow(10, Obj_KanaText.MaxLength + 1)) ''単純に入力可能な桁数を超しただけの数基準で処理
-                Select Case int
+                intUpperBound = CInt(Math.Pow(10, txtTargetNum.MaxLength + 1)) ''単純に入力可能な桁数を超しただけの数基準で処理
+                Select Case intNumber
 
                     Case Is < 0
-                        int = 0
-                    Case Is >= intSqlNumSuperscript
-                        int = intSqlNumSuperscript - 1
+                        intNumber = 0
+                    Case Is >= intUpperBound
+                        intNumber = intUpperBound - 1
                     Case Else
 
                 End Select
@@ -550,18 +550,18 @@ Partial Public Class personal
             End If
 
             ''表示可能数値ありなしで表示を分ける
-            If int = Integer.MinValue Then
+            If intNumber = Integer.MinValue Then
 
                 txtInputNum.Value = String.Empty
 
             Else
 
-                txtInputNum.Value = int.ToString()
+                txtInputNum.Value = intNumber.ToString()
 
             End If
 
             ''番号入力ポップアップの非表示中に入力可能桁数を変更する
-            txtInputNum.MaxLength = Obj_KanaText.MaxLength
+            txtInputNum.MaxLength = txtTargetNum.MaxLength
             ''一覧中どの項目を入力するか
             lblInputNumTitle.Text = Sender_Obj.Text
 
@@ -654,12 +654,12 @@ Partial Public Class personal
 
         ''コードの数値変換を試行
 
-        Dim intObj As Integer = Integer.MinValue
+        Dim intCode As Integer = Integer.MinValue
         Dim wFormat As System.Globalization.DateTimeFormatInfo = GetFormatGG()
 
         With TextObj
 
-            TryIntegerParse(.Text, wFormat, intObj)
+            TryIntegerParse(.Text, wFormat, intCode)
 
         End With
 
@@ -729,21 +729,21 @@ Partial Public Class personal
             If (TextObj Is Nothing = False) Then
 
                 ''入力番号を示すオブジェクトの表示可能状態の値保存用
-                Dim int2 As Integer = Integer.MinValue
+                Dim intInputNum As Integer = Integer.MinValue
 
                 ''入力番号を示すオブジェクトの状態を反映していない値入力用
-                Dim int As Integer = Integer.MinValue
+                Dim intBoxNum As Integer = Integer.MinValue
 
                 ''数値変換に使用する書式情報
                 Dim wFormat As System.Globalization.DateTimeFormatInfo = GetFormatGG()
 
                 ''入力可能な状態の入力となる番号から再変換
-                TryIntegerParse(TextObj.Text, wFormat, int)
+                TryIntegerParse(TextObj.Text, wFormat, intBoxNum)
                 ''番号入力ポップアップのテキスト変換
-                TryIntegerParse(txtInputNum.Value, wFormat, int2)
+                TryIntegerParse(txtInputNum.Value, wFormat, intInputNum)
 
                 ''変更されていれば、その下位を未選択状態にする
-                If int2 <> int Then
+                If intInputNum <> intBoxNum Then
                     If TextObj.Equals(txtBookNum) Then
                         txtPageNum.Text = String.Empty
                         txtLineNum.Text = String.Empty
@@ -848,7 +848,7 @@ Partial Public Class personal
         Dim fieldName As String
 
         Dim strListCaption() As String
-        Dim totalList As String
+        Dim wInfoMsg As String
         Dim strErrorMsg As String
 
         Dim wFormat As System.Globalization.DateTimeFormatInfo
@@ -1041,13 +1041,13 @@ Partial Public Class personal
                         ''0：投票区
                         Select Case i
 
-                            Case 0
+                            Case enmTargetNumberKind.投票区
                                 fieldName = "d_tou"
-                            Case 1
+                            Case enmTargetNumberKind.簿冊
                                 fieldName = "d_bo"
-                            Case 2
+                            Case enmTargetNumberKind.頁
                                 fieldName = "d_pj"
-                            Case 3
+                            Case enmTargetNumberKind.行
                                 fieldName = "d_gyo"
 
                         End Select
@@ -1101,20 +1101,20 @@ Partial Public Class personal
             strListCaption(11) = DirectCast(IIf(chkAllShow.Checked, "有", "無"), String)
 
 
-            totalList = String.Empty
+            wInfoMsg = String.Empty
 
             ''一覧を作成
             Dim intPageFirstCount(2) As Integer
-            strErrorMsg = ShowList(strSqlWhere, chkAllShow.Checked, chkAllEntry.Checked, Integer.MinValue, intPageFirstCount, strListCaption, totalList)
+            strErrorMsg = ShowList(strSqlWhere, chkAllShow.Checked, chkAllEntry.Checked, Integer.MinValue, intPageFirstCount, strListCaption, wInfoMsg)
             If (strErrorMsg.Length > 0) Then
 
                 SetDBError(strErrorMsg)
 
             Else
 
-                If (totalList.Length > 0) Then
+                If (wInfoMsg.Length > 0) Then
 
-                    hidMessage.Value = totalList
+                    hidMessage.Value = wInfoMsg
 
                 End If
 
@@ -1256,15 +1256,15 @@ Partial Public Class personal
 
         Dim pDate As Date = Nothing
 
-        Dim fin As String = String.Empty
+        Dim strResult As String = String.Empty
 
         If (TryDateParse(strDate, FormatGG, pDate)) Then
 
-            fin = ToJP(pDate, "ggy年M月d日", True)
+            strResult = ToJP(pDate, "ggy年M月d日", True)
 
         End If
 
-        Return fin
+        Return strResult
 
     End Function
 
@@ -1387,20 +1387,20 @@ Partial Public Class personal
         Dim biFlg As Boolean = True
 
         Dim FormatJP As System.Globalization.DateTimeFormatInfo = GetFormatJP()
-        Dim Format As System.Globalization.DateTimeFormatInfo = GetFormatGG()
+        Dim FormatGG As System.Globalization.DateTimeFormatInfo = GetFormatGG()
 
         ''処理専用接続
         Dim sqlConnect As SqlConnection
 
         ''変数の初期化
         Dim TableEntry As DataTable = Nothing
-        Dim index As Integer
+        Dim intEntryNo As Integer
         Dim intEntryIndex As Integer
-        Dim TableUse As DataTable
+        Dim TableChanges As DataTable
         Dim intUseCount As Integer
 
-        Dim MainDay As String
-        Dim wKey As String
+        Dim strKojin As String
+        Dim strSql As String
 
         Dim wTable As DataTable
 
@@ -1415,15 +1415,15 @@ Partial Public Class personal
         End If
 
         intEntryIndex = Integer.MinValue
-        If (biFlg AndAlso TryIntegerParse(pKeys(1), Format, index)) Then
+        If (biFlg AndAlso TryIntegerParse(pKeys(TAG_INDEX_台帳番号), FormatGG, intEntryNo)) Then
 
             ''台帳キー
             For i As Integer = 0 To TableEntry.Rows.Count - 1
 
                 ''台帳キーを探し日付のみ取得
-                If (CInt(TableEntry.Rows(i).Item("Value")) = index) Then
+                If (CInt(TableEntry.Rows(i).Item("Value")) = intEntryNo) Then
 
-                    txtDetails00.Text = ChangeDate(TableEntry.Rows(i).Item("Text").ToString, Format, FormatJP, True)
+                    txtDetails00.Text = ChangeDate(TableEntry.Rows(i).Item("Text").ToString, FormatGG, FormatJP, True)
                     intEntryIndex = i
                     Exit For
 
@@ -1438,7 +1438,7 @@ Partial Public Class personal
         If (biFlg) Then
 
             Try
-                intUseCount = CInt(pKeys(1))
+                intUseCount = CInt(pKeys(TAG_INDEX_台帳番号))
                 wErrMsg = ChangeUseDB(intUseCount, sqlConnect)
             Catch ex As Exception
                 wErrMsg = ex.Message
@@ -1453,37 +1453,37 @@ Partial Public Class personal
         End If
 
 
-        TableUse = Nothing
+        TableChanges = Nothing
         If biFlg Then
 
-            TableUse = GetTableChanges(sqlConnect, wErrMsg)
-            biFlg = TableUse IsNot Nothing
+            TableChanges = GetTableChanges(sqlConnect, wErrMsg)
+            biFlg = TableChanges IsNot Nothing
 
         End If
 
         wTable = Nothing
-        wKey = String.Empty
+        strSql = String.Empty
         If (biFlg) Then
 
             ''選択された行の個人情報を取得
-            wKey = String.Concat(" WHERE d.[d_tou] = '", pKeys(2), "'")
-            wKey = String.Concat(wKey, " AND d.[d_bo] = '", pKeys(3), "'")
-            wKey = String.Concat(wKey, " AND d.[d_pj] = '", pKeys(4), "'")
-            wKey = String.Concat(wKey, " AND d.[d_gyo] = '", pKeys(5), "'")
+            strSql = String.Concat(" WHERE d.[d_tou] = '", pKeys(TAG_INDEX_投票区), "'")
+            strSql = String.Concat(strSql, " AND d.[d_bo] = '", pKeys(TAG_INDEX_簿冊番号), "'")
+            strSql = String.Concat(strSql, " AND d.[d_pj] = '", pKeys(TAG_INDEX_頁番号), "'")
+            strSql = String.Concat(strSql, " AND d.[d_gyo] = '", pKeys(TAG_INDEX_行番号), "'")
 
-            wTable = GetTable(GetPersonalSql(wKey, intUseCount), sqlConnect, wErrMsg)
+            wTable = GetTable(GetPersonalSql(strSql, intUseCount), sqlConnect, wErrMsg)
 
             biFlg = wTable IsNot Nothing
 
         End If
 
-        MainDay = String.Empty
+        strKojin = String.Empty
 
         If (biFlg) Then
 
             If wTable.Rows.Count > 0 Then
 
-                MainDay = wTable.Rows(0).Item("個人番号").ToString
+                strKojin = wTable.Rows(0).Item("個人番号").ToString
 
                 txtDetails03.Text = wTable.Rows(0).Item("自治体コード").ToString
                 txtDetails04.Text = wTable.Rows(0).Item("投票区").ToString
@@ -1496,7 +1496,7 @@ Partial Public Class personal
                 txtDetails10.Text = wTable.Rows(0).Item("漢字氏名").ToString
 
 
-                txtDetails11.Text = ChangeDate(wTable.Rows(0).Item("生年月日").ToString, Format, FormatJP, True)
+                txtDetails11.Text = ChangeDate(wTable.Rows(0).Item("生年月日").ToString, FormatGG, FormatJP, True)
 
                 txtDetails12.Text = wTable.Rows(0).Item("性別").ToString
                 txtDetails13.Text = wTable.Rows(0).Item("世帯コード").ToString
@@ -1510,10 +1510,10 @@ Partial Public Class personal
                 txtDetails16a.Text = wTable.Rows(0).Item("現住所1").ToString
                 txtDetails16b.Text = wTable.Rows(0).Item("現住所2").ToString
 
-                Dim Log As ArrayList = GetChangesText(wTable.Rows(0), TableUse, False, FormatJP, Format)
-                For iLog As Integer = 0 To Log.Count - 1
+                Dim wListChange As ArrayList = GetChangesText(wTable.Rows(0), TableChanges, False, FormatJP, FormatGG)
+                For iLog As Integer = 0 To wListChange.Count - 1
 
-                    Dim wLog As String() = CType(Log(iLog), String())
+                    Dim wLog As String() = CType(wListChange(iLog), String())
 
                     If wLog(0).Length > 0 Then
 
@@ -1524,8 +1524,8 @@ Partial Public Class personal
                     End If
 
                 Next
-                Log.Clear()
-                Log = Nothing
+                wListChange.Clear()
+                wListChange = Nothing
 
                 ''属性
                 txtDetails18.Text = wTable.Rows(0).Item("属性").ToString
@@ -1557,26 +1557,26 @@ Partial Public Class personal
 
         End If
 
-        If TableUse IsNot Nothing Then
-            TableUse.Clear()
-            TableUse.Dispose()
-            TableUse = Nothing
+        If TableChanges IsNot Nothing Then
+            TableChanges.Clear()
+            TableChanges.Dispose()
+            TableChanges = Nothing
         End If
 
 
         If biFlg Then
 
-            Dim KeyFirstPluy As Integer = Integer.MinValue
-            Dim KeyFirstMinus As Integer = Integer.MinValue
+            Dim intOldestIndex As Integer = Integer.MinValue
+            Dim intNewestIndex As Integer = Integer.MinValue
 
-            Dim i As Integer
+            Dim intStep As Integer
 
             Dim Move As Integer
 
-            Dim KeyMinus As Integer
-            Dim GetPluy As Boolean
+            Dim intPos As Integer
+            Dim bolPrevSame As Boolean
             Dim IsSame As Boolean
-            Dim FarstSet As Boolean
+            Dim bolFound As Boolean
 
             Dim u As Integer
 
@@ -1585,37 +1585,37 @@ Partial Public Class personal
                 ''戻り方向の検索で台帳を参照できなかった場合は進み方向を検索しない
                 If (Not biFlg) Then Exit For
 
-                KeyMinus = intEntryIndex
+                intPos = intEntryIndex
 
                 If Move = 0 Then
 
                     ''戻り方向の検索
-                    i = -1
+                    intStep = -1
 
                 Else
 
-                    i = 1
+                    intStep = 1
 
                 End If
 
                 IsSame = False
-                GetPluy = False
-                FarstSet = False
+                bolPrevSame = False
+                bolFound = False
 
-                Do Until KeyMinus < 0 _
-                        Or KeyMinus >= TableEntry.Rows.Count _
-                                Or FarstSet = True
+                Do Until intPos < 0 _
+                        Or intPos >= TableEntry.Rows.Count _
+                                Or bolFound = True
 
                     IsSame = False
-                    If intEntryIndex <> KeyMinus Then
+                    If intEntryIndex <> intPos Then
 
-                        wErrMsg = ChangeUseDB(CInt(TableEntry.Rows(KeyMinus).Item("Value")), sqlConnect)
+                        wErrMsg = ChangeUseDB(CInt(TableEntry.Rows(intPos).Item("Value")), sqlConnect)
                         biFlg = wErrMsg.Length = 0
                         If (biFlg) Then
 
-                            wKey = String.Concat("SELECT [d_kojin] FROM E_ELNOLIO WHERE [d_kojin] = '", MainDay, "';")
+                            strSql = String.Concat("SELECT [d_kojin] FROM E_ELNOLIO WHERE [d_kojin] = '", strKojin, "';")
 
-                            wTable = GetTable(wKey, sqlConnect, wErrMsg)
+                            wTable = GetTable(strSql, sqlConnect, wErrMsg)
                             biFlg = wTable IsNot Nothing
 
                             If (biFlg) Then
@@ -1631,7 +1631,7 @@ Partial Public Class personal
                         End If
 
                         If (Not biFlg) Then
-                            KeyMinus = Integer.MinValue
+                            intPos = Integer.MinValue
                         End If
 
                     Else
@@ -1642,37 +1642,37 @@ Partial Public Class personal
 
                     If (biFlg) Then
 
-                        If (i < 0) Then
+                        If (intStep < 0) Then
 
-                            If ((Not IsSame And GetPluy)) Then
+                            If ((Not IsSame And bolPrevSame)) Then
 
-                                KeyFirstMinus = KeyMinus - i
+                                intNewestIndex = intPos - intStep
 
-                            ElseIf (IsSame And KeyMinus = 0) Then
+                            ElseIf (IsSame And intPos = 0) Then
 
-                                KeyFirstMinus = KeyMinus
+                                intNewestIndex = intPos
 
                             End If
 
-                            FarstSet = KeyFirstMinus <> Integer.MinValue
+                            bolFound = intNewestIndex <> Integer.MinValue
 
                         Else
 
-                            If ((Not IsSame And GetPluy)) Then
+                            If ((Not IsSame And bolPrevSame)) Then
 
-                                KeyFirstPluy = KeyMinus - i
+                                intOldestIndex = intPos - intStep
 
-                            ElseIf (IsSame And KeyMinus = TableEntry.Rows.Count - 1) Then
+                            ElseIf (IsSame And intPos = TableEntry.Rows.Count - 1) Then
 
-                                KeyFirstPluy = KeyMinus
+                                intOldestIndex = intPos
                             End If
 
-                            FarstSet = KeyFirstPluy <> Integer.MinValue
+                            bolFound = intOldestIndex <> Integer.MinValue
 
                         End If
 
-                        GetPluy = IsSame
-                        KeyMinus = KeyMinus + i
+                        bolPrevSame = IsSame
+                        intPos = intPos + intStep
 
                     End If
 
@@ -1683,22 +1683,22 @@ Partial Public Class personal
 
             If (biFlg) Then
 
-                If (KeyFirstPluy <> Integer.MinValue) Then
+                If (intOldestIndex <> Integer.MinValue) Then
 
-                    txtDetails01.Text = ChangeDate(TableEntry.Rows(KeyFirstPluy).Item("Text").ToString, Format, FormatJP, True)
+                    txtDetails01.Text = ChangeDate(TableEntry.Rows(intOldestIndex).Item("Text").ToString, FormatGG, FormatJP, True)
 
                 End If
 
-                If (KeyFirstMinus <> Integer.MinValue And KeyFirstMinus > 0) Then
+                If (intNewestIndex <> Integer.MinValue And intNewestIndex > 0) Then
 
-                    txtDetails02.Text = ChangeDate(TableEntry.Rows(KeyFirstMinus).Item("Text").ToString, Format, FormatJP, True)
+                    txtDetails02.Text = ChangeDate(TableEntry.Rows(intNewestIndex).Item("Text").ToString, FormatGG, FormatJP, True)
 
                 End If
 
                 Dim RirekiArea As New ArrayList
-                If KeyFirstPluy <> Integer.MinValue Then
+                If intOldestIndex <> Integer.MinValue Then
 
-                    For u = KeyFirstPluy To KeyFirstMinus Step -1
+                    For u = intOldestIndex To intNewestIndex Step -1
 
                         RirekiArea.Add(New String() {TableEntry.Rows(u).Item("Text").ToString, TableEntry.Rows(u).Item("Value").ToString})
 
@@ -1707,7 +1707,7 @@ Partial Public Class personal
                 End If
 
                 Session.Add("S_PERSONAL_HISTORY_AREA", RirekiArea)
-                Session.Add("S_PERSONAL_HISTORY_NUMBER", MainDay)
+                Session.Add("S_PERSONAL_HISTORY_NUMBER", strKojin)
 
             End If
 
@@ -1815,8 +1815,8 @@ Partial Public Class personal
 
             Dim dt As DataTable = Nothing
             Dim hisList As DataTable = New DataTable
-            Dim wFormat As System.Globalization.DateTimeFormatInfo = GetFormatJP()
-            Dim wFormatPJ As System.Globalization.DateTimeFormatInfo = GetFormatGG()
+            Dim wFormatJP As System.Globalization.DateTimeFormatInfo = GetFormatJP()
+            Dim wFormatGG As System.Globalization.DateTimeFormatInfo = GetFormatGG()
 
             For i As Integer = 0 To wList.Count - 1
 
@@ -1847,7 +1847,7 @@ Partial Public Class personal
                         dt.Columns.Add("登録日", GetType(String))
 
                         ''日付を日本語整形で設定
-                        dt.Rows(0).Item("登録日") = ChangeDate(wItem(0), wFormatPJ, wFormat, True)
+                        dt.Rows(0).Item("登録日") = ChangeDate(wItem(0), wFormatGG, wFormatJP, True)
                         ''履歴一覧に追加
                         hisList.Merge(dt)
 
