@@ -86,7 +86,7 @@ Public Class sampling
             Me.Session.Add("S_LAST_TOWN_FIND", String.Empty)
             Me.Session.Add("S_LAST_WARD_FIND", String.Empty)
             'ファイル出力ボタンの権限を設定する
-            If mLevel < 8 Then
+            If mLevel < LEVEL_OUTPUT Then
                 btnOutputFile.Enabled = False
                 btnOutputFile.Style.Add("visibility", "hidden")
             End If
@@ -96,26 +96,26 @@ Public Class sampling
             wValidate = (wErrorMessage.Length = 0)
 
             If wValidate Then
-                Dim wEnableShowFlag As Integer = 1  '1の時可、0の時不可
-                Dim wEnableUseKey As Integer = 1  '1の時可、0の時不可
-                Dim wEntrySeq As Integer = Integer.MinValue
-                Dim wNumbers2() As Integer
+                Dim wUseTownCode As Integer = 1  '1の時可、0の時不可
+                Dim wUseAddCodeEda As Integer = 1  '1の時可、0の時不可
+                Dim wUseBookNumber As Integer = Integer.MinValue
+                Dim wFlagShow() As Integer
 
-                wNumbers2 = GetFlagShowAndUseKey(wConnection, wErrorMessage, wEntrySeq, wEnableShowFlag, wEnableUseKey)
-                wValidate = (wNumbers2 IsNot Nothing)
+                wFlagShow = GetFlagShowAndUseKey(wConnection, wErrorMessage, wUseBookNumber, wUseTownCode, wUseAddCodeEda)
+                wValidate = (wFlagShow IsNot Nothing)
                 If wValidate Then
                     'チェックボックスの操作可否設定
                     '転出者を除く,初めて名簿に載った人のみ,全員表示
                     '以下は修正(要件抽出#27）
                     '全員表示ボタンは転出者を除く(sp)は初期表示時使用不可時、全選択されている事が前提
-                    chkOtherSkipMoved.Enabled = (wNumbers2(3) = 1)
+                    chkOtherSkipMoved.Enabled = (wFlagShow(FLAG_SHOW_INDEX_転出者該当) = FLAG_VIEW_DISPLAY)
                     ' When moved-out people may not be shown, the box is disabled and forced on,
                     ' so such people are always excluded.
                     chkOtherSkipMoved.Checked = Not chkOtherSkipMoved.Enabled  '初期表示の時チェックをはずす
                     'ViewState値を保存する
-                    Me.ViewState.Add("S_SHOW_FLAG_MOVE", wNumbers2(3))  'この値は抽出条件抽出後このViewStateを復旧する必要がある
+                    Me.ViewState.Add("S_SHOW_FLAG_MOVE", wFlagShow(FLAG_SHOW_INDEX_転出者該当))  'この値は抽出条件抽出後このViewStateを復旧する必要がある
                 End If
-                If wEnableShowFlag <> 1 Then
+                If wUseTownCode <> 1 Then
                     '町丁目ボタンの操作可否設定
                     btnSelectTown.Enabled = False
                     ' The "DE" suffix also serves as a marker: ChangeControlsEnabled checks for it
@@ -124,7 +124,7 @@ Public Class sampling
                     txtInputTown.ReadOnly = True
                     txtInputTown.CssClass &= "NU"
                 End If
-                If wEnableUseKey <> 1 Then
+                If wUseAddCodeEda <> 1 Then
                     '枝番ボタンの操作可否設定
                     btnInputEda.Enabled = False
                     btnInputEda.CssClass &= "DE"
@@ -134,7 +134,7 @@ Public Class sampling
             End If
             If wValidate Then
                 'リストレイアウトテーブルの参照
-                wErrorMessage = MyBase.SetListLayout(wConnection, 2)
+                wErrorMessage = MyBase.SetListLayout(wConnection, STATE_SAMPLING)
                 wValidate = (wErrorMessage.Length = 0)
             End If
             '使用テーブルtを選択する WE_CTである
@@ -146,11 +146,11 @@ Public Class sampling
             '町丁目
             If wValidate Then
                 '町丁目の参照
-                wWorkTable = MyBase.GetTableArea(wConnection, 0, wErrorMessage, "")
+                wWorkTable = MyBase.GetTableArea(wConnection, TABLE_AREA_町丁目, wErrorMessage, "")
                 wValidate = (wWorkTable IsNot Nothing)
                 If wValidate Then
                     '参照させる
-                    MyBase.SetSelectItems(sprSelectTown, wWorkTable, 0)
+                    MyBase.SetSelectItems(sprSelectTown, wWorkTable, TABLE_AREA_町丁目)
                     wWorkTable.Dispose()
                     wWorkTable = Nothing
                 End If
@@ -159,11 +159,11 @@ Public Class sampling
             '投票区
             If wValidate Then
                 '投票区の参照
-                wWorkTable = MyBase.GetTableArea(wConnection, 1, wErrorMessage, "")
+                wWorkTable = MyBase.GetTableArea(wConnection, TABLE_AREA_投票区, wErrorMessage, "")
                 wValidate = (wWorkTable IsNot Nothing)
                 If wValidate Then
                     '参照させる
-                    MyBase.SetSelectItems(sprSelectWard, wWorkTable, 1)
+                    MyBase.SetSelectItems(sprSelectWard, wWorkTable, TABLE_AREA_投票区)
                     wWorkTable.Dispose()
                     wWorkTable = Nothing
                 End If
@@ -239,7 +239,7 @@ Public Class sampling
         ' only. An unknown ID writes nothing, but the panel still closes.
         hidInputDate.Value = DirectCast(sender, Button).ID
         pnlInputDate.Visible = True
-        ChangeControlsEnabled(mtvSampling.Views(0), False)
+        ChangeControlsEnabled(mtvSampling.Views(enmViewIndex.INPUT_SEARCH), False)
     End Sub
 
     '生年月日入力パネルの終了
@@ -255,7 +255,7 @@ Public Class sampling
             wText.Text = txtInputDateG.Value & txtInputDateY.Value & txtInputDateM.Value & txtInputDateD.Value
         End If
 
-        ChangeControlsEnabled(mtvSampling.Views(0), True)
+        ChangeControlsEnabled(mtvSampling.Views(enmViewIndex.INPUT_SEARCH), True)
         If pnlInputDate.Visible Then pnlInputDate.Visible = False
     End Sub
 
@@ -292,14 +292,14 @@ Public Class sampling
 
         ' The panel takes the same length limit as the field it edits.
         txtInputCode.MaxLength = wText.MaxLength
-        lblInputCodeTitle.Text = DirectCast(sender, Button).Text
+        lblInputCodeTitle.Text = wButton.Text
         ' Titles longer than two characters get a line break after the second character.
         If lblInputCodeTitle.Text.Length > 2 Then
             lblInputCodeTitle.Text = lblInputCodeTitle.Text.Substring(0, 2) & "<br />" & lblInputCodeTitle.Text.Substring(2)
         End If
         hidInputCode.Value = wButton.ID
         pnlInputCode.Visible = True
-        ChangeControlsEnabled(mtvSampling.Views(0), False)
+        ChangeControlsEnabled(mtvSampling.Views(enmViewIndex.INPUT_SEARCH), False)
     End Sub
 
     'コード入力パネルの終了
@@ -317,7 +317,7 @@ Public Class sampling
             wText.Text = txtInputCode.Value
         End If
 
-        ChangeControlsEnabled(mtvSampling.Views(0), True)
+        ChangeControlsEnabled(mtvSampling.Views(enmViewIndex.INPUT_SEARCH), True)
         pnlInputCode.Visible = False
     End Sub
 
@@ -362,13 +362,13 @@ Public Class sampling
             txtInputNum.Value = intNumber.ToString
         End If
         txtInputNum.MaxLength = wText.MaxLength
-        lblInputNumTitle.Text = DirectCast(sender, Button).Text
+        lblInputNumTitle.Text = wButton.Text
         If lblInputNumTitle.Text.Length > 2 Then
             lblInputNumTitle.Text = lblInputNumTitle.Text.Substring(0, 2) & "<br />" & lblInputNumTitle.Text.Substring(2)
         End If
         hidInputNumber.Value = wButton.ID
         pnlInputNumber.Visible = True
-        ChangeControlsEnabled(mtvSampling.Views(0), False)
+        ChangeControlsEnabled(mtvSampling.Views(enmViewIndex.INPUT_SEARCH), False)
     End Sub
 
     '数値入力パネルの終了
@@ -396,7 +396,7 @@ Public Class sampling
             wText.Text = txtInputNum.Value
         End If
 
-        ChangeControlsEnabled(mtvSampling.Views(0), True)
+        ChangeControlsEnabled(mtvSampling.Views(enmViewIndex.INPUT_SEARCH), True)
         pnlInputNumber.Visible = False
     End Sub
 
@@ -538,10 +538,10 @@ Public Class sampling
 
             '町丁目
             If wValidate And bolTown Then
-                wWorkTable = MyBase.GetTableArea(wConnection, 0, wErrorMessage, strFindCode)
+                wWorkTable = MyBase.GetTableArea(wConnection, TABLE_AREA_町丁目, wErrorMessage, strFindCode)
                 wValidate = (wWorkTable IsNot Nothing)
                 If wValidate Then
-                    MyBase.SetSelectItems(sprSelectTown, wWorkTable, 0)
+                    MyBase.SetSelectItems(sprSelectTown, wWorkTable, TABLE_AREA_町丁目)
                     wWorkTable.Dispose()
                     wWorkTable = Nothing
                     SaveSessionStr("S_LAST_TOWN_FIND", strFindCode)
@@ -550,10 +550,10 @@ Public Class sampling
 
             '投票区
             If wValidate And Not bolTown Then
-                wWorkTable = MyBase.GetTableArea(wConnection, 1, wErrorMessage, strFindCode)
+                wWorkTable = MyBase.GetTableArea(wConnection, TABLE_AREA_投票区, wErrorMessage, strFindCode)
                 wValidate = (wWorkTable IsNot Nothing)
                 If wValidate Then
-                    MyBase.SetSelectItems(sprSelectWard, wWorkTable, 1)
+                    MyBase.SetSelectItems(sprSelectWard, wWorkTable, TABLE_AREA_投票区)
                     wWorkTable.Dispose()
                     wWorkTable = Nothing
                     SaveSessionStr("S_LAST_WARD_FIND", strFindCode)
@@ -875,9 +875,9 @@ Public Class sampling
             intShowFlag = DirectCast(Me.ViewState("S_SHOW_FLAG_MOVE"), Integer)
         Catch ex As Exception
             If chkOtherSkipMoved.Enabled Then
-                intShowFlag = 1
+                intShowFlag = FLAG_VIEW_DISPLAY
             Else
-                intShowFlag = 0
+                intShowFlag = FLAG_VIEW_NONE
             End If
         End Try
         MyBase.ClearList()
@@ -891,7 +891,7 @@ Public Class sampling
         Me.Header.Title = GetMainViewTitle()
         ' The output level is checked again on click; the hidden button set up at first load is
         ' not relied on alone.
-        If mLevel < 8 Then
+        If mLevel < LEVEL_OUTPUT Then
             hidMessage.Value = btnOutputFile.Text & "を実行する権限がありません。"
             Exit Sub
         End If
@@ -980,7 +980,7 @@ Public Class sampling
             Try
                 ' Restores the moved-out checkbox rule saved at first load. If the ViewState value
                 ' is missing, the exception is ignored and the base setting stands.
-                chkOtherSkipMoved.Enabled = (DirectCast(Me.ViewState("S_SHOW_FLAG_MOVE"), Integer) = 1)
+                chkOtherSkipMoved.Enabled = (DirectCast(Me.ViewState("S_SHOW_FLAG_MOVE"), Integer) = FLAG_VIEW_DISPLAY)
             Catch ex As Exception
             End Try
         End If
@@ -1100,7 +1100,7 @@ Public Class sampling
     'データ件数を得る
     Private Function GetDataCount() As Integer
         Const cErrorCount As Integer = Integer.MinValue
-        Dim dteWorkDays() As Integer  '生年月日入力要素
+        Dim intAges() As Integer  '生年月日入力要素
         Dim wErrorMessage As String
         Dim wConnection As SqlConnection
         Dim wSqlWhere As String
@@ -1111,8 +1111,8 @@ Public Class sampling
         Dim wTable As DataTable
         Dim intCount As Integer
 
-        dteWorkDays = CheckInputAge()
-        If dteWorkDays Is Nothing Then Return cErrorCount
+        intAges = CheckInputAge()
+        If intAges Is Nothing Then Return cErrorCount
         strTownCodes = CheckInputTown()
         If strTownCodes Is Nothing Then Return cErrorCount
         strWardCode = GetSearchWardCode()
@@ -1131,7 +1131,7 @@ Public Class sampling
             '検索条件WHERE句の作成
             Dim wSearch As String
             Dim wLimitFind As Integer
-            wSearch = GetSqlWhere(dteWorkDays, strTownCodes, strWardCode)
+            wSearch = GetSqlWhere(intAges, strTownCodes, strWardCode)
             ' The search clause is joined with " AND ", so the area clause must already carry the
             ' WHERE that follows "FROM E_ELNOLIO d".
             If wSearch.Length > 0 Then wSqlWhere &= " AND " & wSearch
@@ -1189,7 +1189,7 @@ Public Class sampling
                 ' hidden condition are therefore left out of the count, which otherwise is simply
                 ' the row count of the query.
                 For intIndex = 0 To wNumbers.Length - 1
-                    If wNumbers(intIndex) <> 1 Then
+                    If wNumbers(intIndex) <> FLAG_VIEW_DISPLAY Then
                         If strSql.Length > 0 Then strSql &= " AND "
                         strSql &= "[条件該当" & intIndex.ToString & "]=0"
                     End If
@@ -1323,15 +1323,11 @@ Public Class sampling
         End If
 
         If Me.chkOtherSkipMoved.Checked Then
-            Dim intI As Short = 11
-            Dim intE As Short = 12
-            Dim intT As Short = 13
-
             If strSql.Length > 0 Then strSql &= " AND "
             ' NULL is tested on its own because NOT IN on a NULL column gives unknown in SQL.
             ' Without it, rows with no d_outjiu value would also be dropped.
             strSql &= "(d.[d_outjiu] IS NULL"
-            strSql &= " OR d.[d_outjiu] NOT IN('" & intI.ToString() & "','" & intE.ToString() & "','" & intT.ToString() & "')"
+            strSql &= " OR d.[d_outjiu] NOT IN('" & CODE_CHANGES_国外転出.ToString() & "','" & CODE_CHANGES_県外転出.ToString() & "','" & CODE_CHANGES_県内転出.ToString() & "')"
             strSql &= ")"
         End If
         If Me.chkOtherOnlyFirst.Checked Then
@@ -1363,22 +1359,22 @@ Public Class sampling
         Dim wTable As DataTable = New DataTable()
         Dim wCol As Integer
         Dim wRightCol As Integer
-        Dim wLayoutRow() As DataRow
+        Dim wHeaderCol() As DataRow
         Dim wRow As Integer
         Dim wBottomRow As Integer
-        Dim wLayoutCol() As DataRow
+        Dim wHeaderRow() As DataRow
 
         ' Columns are named "1" to the highest l_col, matching the l_col values used as keys
         ' below. The layout table must not be empty, or index 0 here fails.
-        wLayoutRow = wLayoutTable.Select("l_col = MAX(l_col) ")
-        wRightCol = wLayoutRow(0)("l_col")
+        wHeaderCol = wLayoutTable.Select("l_col = MAX(l_col) ")
+        wRightCol = wHeaderCol(0)("l_col")
         For wCol = 1 To wRightCol
             wTable.Columns.Add(wCol.ToString())
         Next
-        wLayoutCol = wLayoutTable.Select("l_row = MAX(l_row) ")
-        wBottomRow = wLayoutCol(0)("l_row")
+        wHeaderRow = wLayoutTable.Select("l_row = MAX(l_row) ")
+        wBottomRow = wHeaderRow(0)("l_row")
         For wRow = 1 To wBottomRow
-            Dim wDataRow As IEnumerable(Of DataRow) = wLayoutTable.AsEnumerable().Where(Function(l) l.Item("l_row").ToString() = wRow.ToString()).OrderBy(Function(l) l.Item("l_col")).Select(Function(l) l)
+            Dim wDataRow As IEnumerable(Of DataRow) = wLayoutTable.AsEnumerable().Where(Function(l) l.Item("l_row").ToString() = wRow.ToString()).OrderBy(Function(l) l.Item("l_col"))
             Dim wDr As DataRow = wTable.NewRow()
             For Each wCD As DataRow In wDataRow
                 wDr(wCD.Item("l_col").ToString()) = wCD.Item("l_itemdna").ToString()
@@ -1390,7 +1386,7 @@ Public Class sampling
         ' layout and 100 records, the table has 2 + 200 = 202 rows.
         For Each wLD As DataRow In wListDat.Rows
             For wBaseRow As Integer = 1 To wBottomRow
-                Dim wCol2 As IEnumerable(Of DataRow) = wLayoutTable.AsEnumerable().Where(Function(l) l.Item("l_row").ToString() = wBaseRow.ToString()).OrderBy(Function(l) l.Item("l_col")).Select(Function(l) l)
+                Dim wCol2 As IEnumerable(Of DataRow) = wLayoutTable.AsEnumerable().Where(Function(l) l.Item("l_row").ToString() = wBaseRow.ToString()).OrderBy(Function(l) l.Item("l_col"))
                 Dim wDr2 As DataRow = wTable.NewRow()
                 For Each wCD2 As DataRow In wCol2
                     wDr2(wCD2.Item("l_col").ToString()) = wLD(wCD2.Item("l_itemna").ToString())
@@ -1532,7 +1528,7 @@ Public Class sampling
 
                 Dim wCellFont As XSSFFont = book.CreateFont()
 
-                Dim wTempRow As IEnumerable(Of DataRow) = wLayoutTable.AsEnumerable().Where(Function(l) l.Item("l_row").ToString() = (wDatarow + 1).ToString() And l.Item("l_col").ToString() = (wDatacol + 1).ToString()).Select(Function(l) l)
+                Dim wTempRow As IEnumerable(Of DataRow) = wLayoutTable.AsEnumerable().Where(Function(l) l.Item("l_row").ToString() = (wDatarow + 1).ToString() And l.Item("l_col").ToString() = (wDatacol + 1).ToString())
 
                 If wTempRow.Count() > 0 Then
                     ' A layout alignment of 0 means centre and 2 means right. Any other value is
